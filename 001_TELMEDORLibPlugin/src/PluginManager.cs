@@ -145,7 +145,11 @@ namespace TELMEDOR.Lib.Plugin
 
         public Assembly LoadPluginFromPath(string path)
         {
-            return PluginManager<PluginType, PluginInformationType>.assemblyHolder.LoadAssembly(path);
+            var assembly = PluginManager<PluginType, PluginInformationType>.assemblyHolder.LoadAssembly(path);
+            // A plug-in that passes VerifyAssembly is recorded once with its information.
+            if (assembly != null && VerifyAssembly(assembly) && !LoadedPlugins.Any(p => p.Location == assembly.Location))
+                LoadedPlugins.Add(GetPluginInformation(assembly));
+            return assembly;
         }
 
         protected virtual bool VerifyAssembly(Assembly assembly)
@@ -159,7 +163,10 @@ namespace TELMEDOR.Lib.Plugin
         /// <returns></returns>
         public bool ReloadPlugins()
         {
-            throw new NotImplementedException();
+            bool result = UnloadAllPlugins();
+            foreach (var path in GetAvailablePluginPaths())
+                result &= LoadPluginFromPath(path) != null;
+            return result;
         }
 
         /// <summary>
@@ -168,16 +175,21 @@ namespace TELMEDOR.Lib.Plugin
         /// <returns></returns>
         public bool UnloadAllPlugins()
         {
-            throw new NotImplementedException();
+            bool result = true;
+            foreach (var plugin in LoadedPlugins.ToList())
+                result &= UnloadPlugin(plugin.Location);
+            return result;
         }
 
         public bool UnloadPlugin(Assembly assembly)
         {
+            LoadedPlugins.RemoveAll(p => p.Location == assembly.Location);
             return PluginManager<PluginType, PluginInformationType>.assemblyHolder.UnloadAssembly(assembly);
         }
 
         public bool UnloadPlugin(string filename)
         {
+            LoadedPlugins.RemoveAll(p => p.Location.ToLower() == Path.Combine(AppRoot, filename).ToLower());
             return PluginManager<PluginType, PluginInformationType>.assemblyHolder.UnloadAssembly(filename);
         }
 

@@ -261,7 +261,7 @@ Module Lizenz
 
         Else
             If response.Length < 9 Then
-                MsgBox("NOK: LK too short: " & response.ToString)
+                If Not silent Then MsgBox("NOK: LK too short: " & response.ToString)
                 Exit Sub
 
             End If

@@ -76,48 +76,13 @@ Public Class Service1
         If Lizenz.Licensed = True Then
             ' Service can startup because it is a valid service for a customer
             Log("Licenced till " + Lizenz.ExpireDate.ToString("dd.MM.yyyy"))
-            For Each scannerEntry As Scanner In MRegistry.Scanners
-
-                Dim scannerKeyence As New KeyenceScanner With {.IpAddress = scannerEntry.IpAddress}
-                scannerKeyence.Name = scannerEntry.ScannerId
-
-                AddHandler scannerKeyence.OnErrorReceived, AddressOf OnErrorReceived
-                AddHandler scannerKeyence.OnScanEvent, AddressOf OnScanEvent
-                AddHandler scannerKeyence.OnInformationReceived, AddressOf OnInformationReceivedEvent
-                ' Only scanners that connect are kept in Scanners, so OnStop and the console test
-                ' see only those. A failed scanner is unhooked and disposed so it raises no
-                ' events.
-                If scannerKeyence.Connect Then
-                    scannerKeyence.Enable()
-                    Scanners.Add(scannerKeyence)
-                    Log(String.Format("Successfully connected to {0} ({1})", scannerKeyence.Name, scannerKeyence.IpAddress))
-                Else
-                    RemoveHandler scannerKeyence.OnErrorReceived, AddressOf OnErrorReceived
-                    RemoveHandler scannerKeyence.OnScanEvent, AddressOf OnScanEvent
-                    RemoveHandler scannerKeyence.OnInformationReceived, AddressOf OnInformationReceivedEvent
-                    scannerKeyence.Disable()
-                    scannerKeyence.Disconnect()
-                    scannerKeyence.Dispose()
-                    Log(String.Format("Couldn't connect to {0} ({1})", scannerKeyence.Name, scannerKeyence.IpAddress))
-                End If
-            Next
-
-            ' A service that connects to no scanner stops the process with exit code 1 instead of
-            ' running idle.
-            If Scanners.Count = 0 Then
-                ExitWithFailure("Couldn't connect to any scanners on startup.")
-            End If
-
-            If serviceInfo.TestTrigger Then
-                testThread = New Thread(AddressOf TestThreadMethod)
-                testThread.Start(serviceInfo.TriggerInterval)
-            End If
+            StartScanners(serviceInfo)
         Else
             Log("Service not licenced. Service stopped")
 
             ' When run from the console, Stop is used so the test loop can return. As a service,
             ' End terminates the process at once.
-            If Environment.UserInteractive = True Then
+            If Not Console.IsInputRedirected Then
                 ' Not invoked as service but interactive
                 ' usually if invoked from ScanGwk.exe in debug mode
                 Me.Stop()
@@ -128,6 +93,48 @@ Public Class Service1
         End If
 
 
+    End Sub
+
+    ''' <summary>
+    ''' Connects every scanner of the service, as OnStart does once the licence check passed.
+    ''' </summary>
+    Private Sub StartScanners(serviceInfo As ServiceInformation)
+        For Each scannerEntry As Scanner In MRegistry.Scanners
+
+            Dim scannerKeyence As New KeyenceScanner With {.IpAddress = scannerEntry.IpAddress}
+            scannerKeyence.Name = scannerEntry.ScannerId
+
+            AddHandler scannerKeyence.OnErrorReceived, AddressOf OnErrorReceived
+            AddHandler scannerKeyence.OnScanEvent, AddressOf OnScanEvent
+            AddHandler scannerKeyence.OnInformationReceived, AddressOf OnInformationReceivedEvent
+            ' Only scanners that connect are kept in Scanners, so OnStop and the console test
+            ' see only those. A failed scanner is unhooked and disposed so it raises no
+            ' events.
+            If scannerKeyence.Connect Then
+                scannerKeyence.Enable()
+                Scanners.Add(scannerKeyence)
+                Log(String.Format("Successfully connected to {0} ({1})", scannerKeyence.Name, scannerKeyence.IpAddress))
+            Else
+                RemoveHandler scannerKeyence.OnErrorReceived, AddressOf OnErrorReceived
+                RemoveHandler scannerKeyence.OnScanEvent, AddressOf OnScanEvent
+                RemoveHandler scannerKeyence.OnInformationReceived, AddressOf OnInformationReceivedEvent
+                scannerKeyence.Disable()
+                scannerKeyence.Disconnect()
+                scannerKeyence.Dispose()
+                Log(String.Format("Couldn't connect to {0} ({1})", scannerKeyence.Name, scannerKeyence.IpAddress))
+            End If
+        Next
+
+        ' A service that connects to no scanner stops the process with exit code 1 instead of
+        ' running idle.
+        If Scanners.Count = 0 Then
+            ExitWithFailure("Couldn't connect to any scanners on startup.")
+        End If
+
+        If serviceInfo.TestTrigger Then
+            testThread = New Thread(AddressOf TestThreadMethod)
+            testThread.Start(serviceInfo.TriggerInterval)
+        End If
     End Sub
 
     ''' <summary>
@@ -203,7 +210,7 @@ Public Class Service1
                     Catch ex As Exception
                         Log("Transmission failed. Error: " & ex.Message & vbCrLf & ex.StackTrace)
                     End Try
-                Case EServiceAccess.RFC
+                Case EServiceAccess.BatchInput
                     Try
                         ' Both config paths must be set and the files must exist, otherwise the
                         ' scan is logged but not sent.
@@ -255,7 +262,7 @@ Public Class Service1
         If CInt(MRegistry.LogLevel) <> 0 Then
             EventLog.WriteEntry(sSource, displayServiceName + ":" + pMessage)
         End If
-        If Environment.UserInteractive Then
+        If Not Console.IsInputRedirected Then
             Console.WriteLine(pMessage)
         End If
     End Sub
@@ -344,7 +351,7 @@ Public Class Service1
         Dim principal As System.Security.Principal.WindowsPrincipal = New System.Security.Principal.WindowsPrincipal(identity)
         Dim isAdmin = principal.IsInRole(System.Security.Principal.WindowsBuiltInRole.Administrator)
         Dim clArgs = System.Environment.GetCommandLineArgs()
-        If Environment.UserInteractive = True Then
+        If Not Console.IsInputRedirected Then
             Try
                 ' This only checks that the SAP Logon COM component can be created. A failure
                 ' shows a warning, and startup continues.

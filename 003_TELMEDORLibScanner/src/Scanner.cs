@@ -130,6 +130,11 @@ namespace TELMEDOR.Lib.Scanner
             return SearchForPlugins();
         }
 
+        public override List<ScannerInformation> GetLoadedPlugins()
+        {
+            return LoadedPlugins;
+        }
+
         public override ScannerInformation GetPluginInformation(string filename)
         {
             // Plain file names are resolved against AppRoot; use GetPluginInformationFromPath for
@@ -263,6 +268,7 @@ namespace TELMEDOR.Lib.Scanner
         PDF417 = 6,
         DATAMATRIX = 7,
         QRCODE = 8,
-        KEYBOARD = 9
+        KEYBOARD = 9,
+        DataMan470 = 10
     }
 }

@@ -1,5 +1,5 @@
 using Keyence.AutoID.SDK;
-using Logik.Scanner;
+using TELMEDOR.Lib.Scanner;
 using Newtonsoft.Json;
 using System;
 using System.Collections.Concurrent;
@@ -15,7 +15,7 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
     /// Keyence reader driver; all ReaderAccessor use on the receive path, connect and heartbeat
     /// check is serialized through ReaderAccessorLock.
     /// </summary>
-    public sealed class KeyenceScanner : Logik.Scanner.Scanner {
+    public sealed class KeyenceScanner : TELMEDOR.Lib.Scanner.Scanner {
         #region Members and Properties
         [JsonIgnore]
         ReaderAccessor ReaderAccessor { get; set; } = new();
@@ -342,12 +342,12 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
             }
         }
 
-        public override List<Logik.Scanner.Scanner> DiscoverScanners() {
+        public override List<TELMEDOR.Lib.Scanner.Scanner> DiscoverScanners() {
             return DiscoverScannersStatic();
         }
 
-        public static List<Logik.Scanner.Scanner> DiscoverScannersStatic() {
-            List<Logik.Scanner.Scanner> resultList = new();
+        public static List<TELMEDOR.Lib.Scanner.Scanner> DiscoverScannersStatic() {
+            List<TELMEDOR.Lib.Scanner.Scanner> resultList = new();
 
             // A 30 s search timeout per network interface, so discovery can block for minutes on
             // hosts with several interfaces.
@@ -385,15 +385,15 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
         }
 
 
-        public override Task<List<Logik.Scanner.Scanner>> DiscoverScannersAsync() {
+        public override Task<List<TELMEDOR.Lib.Scanner.Scanner>> DiscoverScannersAsync() {
             return DiscoverScannersAsyncStatic();
         }
 
         /// <summary>
         /// The returned task is not started; the caller must call Start or nothing runs.
         /// </summary>
-        public Task<List<Logik.Scanner.Scanner>> DiscoverScannersAsyncStatic() {
-            return new Task<List<Logik.Scanner.Scanner>>(() => {
+        public Task<List<TELMEDOR.Lib.Scanner.Scanner>> DiscoverScannersAsyncStatic() {
+            return new Task<List<TELMEDOR.Lib.Scanner.Scanner>>(() => {
                 return DiscoverScannersStatic();
             });
         }
@@ -427,6 +427,25 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
 
         public override bool SendRejected() {
             return true;
+        }
+
+        public override ScannerInformation GetScannerInformation() {
+            var assembly = typeof(KeyenceScanner).Assembly;
+            var (available, message) = IsAvailable();
+            return new ScannerInformation(assembly.GetName().Version, assembly.GetTypes(), typeof(KeyenceScanner), assembly.Location, available, message);
+        }
+
+        /// <summary>
+        /// The driver works only where the reader SDK assembly it was built against loads.
+        /// </summary>
+        public static (bool, string) IsAvailable() {
+            var sdk = typeof(KeyenceScanner).Assembly.GetReferencedAssemblies().First(a => a.Name == "Keyence.AutoID.SDK");
+            try {
+                System.Reflection.Assembly.Load(sdk);
+                return (true, string.Empty);
+            } catch (Exception ex) {
+                return (false, $"{sdk.Name} could not be loaded: {ex.Message}");
+            }
         }
         #endregion
 
@@ -607,7 +626,7 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
                             ScanData = result.ScanData,
                             ScanType = ScanType.DataMan470,
                             Timestamp = DateTime.Now,
-                        });
+                        }, null);
                     RaiseOnScanEvent(scanEventArgs);
 
                     // Null ReturnData from the host means accepted; anything else is a reject.
