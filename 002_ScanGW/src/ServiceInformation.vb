@@ -180,9 +180,10 @@ Public Class ServiceInformation
             loProcess.StartInfo.CreateNoWindow = True
             loProcess.StartInfo.Verb = "runas"
             loProcess.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
-            ' Start returns without waiting for sc.exe and its exit code is not read, so this
-            ' command and the failure command below can overlap.
+            ' The service must exist before the failure command below configures it, so this
+            ' waits for sc.exe; its exit code is not read.
             loProcess.Start()
+            loProcess.WaitForExit()
         Else
             Dim lsCommand As String = String.Format("config {0} start= {1}", lsServiceArg, lsStartType)
 
@@ -299,7 +300,7 @@ Public Class ServiceInformation
                 loSubKeyDetailsScanner.SetValue("port", "", Microsoft.Win32.RegistryValueKind.String)
             End If
 
-            loSubKeyDetailsScanner.SetValue("access", pScanners(i).Access, Microsoft.Win32.RegistryValueKind.String)
+            loSubKeyDetailsScanner.SetValue("access", pScanners(i).Access.ToString(), Microsoft.Win32.RegistryValueKind.String)
 
             loSubKey.Flush()
 

@@ -20,10 +20,13 @@ namespace KeyenceReader
         private readonly Dictionary<string, string> settings;
         private readonly List<TcpListener> listeners = new List<TcpListener>();
         private readonly List<TcpClient> dataClients = new List<TcpClient>();
+        private readonly List<TcpClient> commandClients = new List<TcpClient>();
         private int nextCode;
         private volatile bool running;
 
         public List<string> Commands { get; } = new List<string>();
+        public int CommandLinks => commandLinks;
+        private int commandLinks;
 
         public Reader(Dictionary<string, string> settings)
         {
@@ -54,8 +57,9 @@ namespace KeyenceReader
             listeners.Clear();
             lock (dataClients)
             {
-                foreach (var client in dataClients) client.Dispose();
+                foreach (var client in dataClients.Concat(commandClients)) client.Dispose();
                 dataClients.Clear();
+                commandClients.Clear();
             }
         }
 
@@ -87,7 +91,7 @@ namespace KeyenceReader
             int b;
             while (true)
             {
-                try { b = stream.ReadByte(); } catch (IOException) { yield break; }
+                try { b = stream.ReadByte(); } catch (Exception) { yield break; }
                 if (b < 0) yield break;
                 if (b == '\r' || b == '\n')
                 {
@@ -100,15 +104,19 @@ namespace KeyenceReader
 
         private void ServeCommands(TcpClient client)
         {
+            Interlocked.Increment(ref commandLinks);
+            lock (dataClients) commandClients.Add(client);
             using (client)
             {
                 foreach (var command in Lines(client))
                 {
                     lock (Commands) Commands.Add(command);
                     var reply = Encoding.ASCII.GetBytes(Answer(command) + "\r");
-                    try { client.GetStream().Write(reply, 0, reply.Length); } catch (IOException) { return; }
+                    try { client.GetStream().Write(reply, 0, reply.Length); } catch (IOException) { break; }
                 }
             }
+            lock (dataClients) commandClients.Remove(client);
+            Interlocked.Decrement(ref commandLinks);
         }
 
         private void ServeControl(TcpClient client)

@@ -1,0 +1,78 @@
+using System.IO;
+using System.Linq;
+using TELMEDOR.Lib.Plugin;
+using TELMEDOR.Lib.Scanner;
+using TELMEDOR.Lib.Scanner.KeyenceScanner;
+using Xunit;
+
+namespace LibraryTests
+{
+    /// <summary>
+    /// The plug-in is the real Scanner.KeyenceScanner.dll beside these tests.
+    /// </summary>
+    public class PluginManagerTests
+    {
+        private static readonly string PluginPath = Path.Combine(Path.GetDirectoryName(typeof(PluginManagerTests).Assembly.Location), "Scanner.KeyenceScanner.dll");
+
+        [Fact]
+        public void AvailablePluginsListKeyenceScanner()
+        {
+            var manager = new ScannerManager();
+            var info = Assert.Single(manager.GetAvailablePlugins());
+            Assert.Equal("KeyenceScanner [1.0.0.0] [Available]", info.ToString());
+            Assert.Equal(typeof(KeyenceScanner).FullName, info.ScannerType.FullName);
+            Assert.Equal(new[] { "KeyenceScanner" }, manager.GetAvailablePluginNames());
+        }
+
+        [Fact]
+        public void PluginInformationFromFileNamePathAndAssembly()
+        {
+            var manager = new ScannerManager();
+            Assert.Equal("KeyenceScanner", manager.GetPluginInformation("Scanner.KeyenceScanner.dll").Name);
+            Assert.Equal(PluginPath, manager.GetPluginInformationFromPath(PluginPath).Location);
+            var info = manager.GetPluginInformation(typeof(KeyenceScanner).Assembly);
+            Assert.True(info.Available);
+            Assert.Equal("Scanner.KeyenceScanner.dll", info.FileName);
+        }
+
+        [Fact]
+        public void PluginByNameCreatesTheScanner()
+        {
+            var manager = new ScannerManager();
+            // The plug-in lives in its own load context and shares the Scanner base with the host.
+            Scanner scanner = manager.GetPluginByName("keyencescanner");
+            Assert.Equal(typeof(KeyenceScanner).FullName, scanner.GetType().FullName);
+            Assert.Null(manager.GetPluginByName("CognexScanner"));
+        }
+
+        [Fact]
+        public void LoadUnloadAndReload()
+        {
+            var manager = new ScannerManager();
+            var assembly = manager.LoadPlugin("Scanner.KeyenceScanner.dll");
+            Assert.Same(assembly, manager.LoadPluginFromPath(PluginPath));
+            Assert.Equal("KeyenceScanner", Assert.Single(manager.GetLoadedPlugins()).Name);
+            Assert.Equal(1, manager.Count);
+            Assert.True(manager.UnloadPlugin(assembly));
+            Assert.Equal(0, manager.Count);
+
+            Assert.True(manager.ReloadPlugins());
+            Assert.Equal(1, manager.Count);
+            Assert.True(manager.UnloadAllPlugins());
+            Assert.Empty(manager.GetLoadedPlugins());
+        }
+
+        [Fact]
+        public void NoDialogAssemblyMeansNoWinForms()
+        {
+            Assert.False(new ScannerManager().ProvidesWinFormsFor(new KeyenceScanner()));
+        }
+
+        [Fact]
+        public void HolderFileHasTheHolderAsItsFirstType()
+        {
+            var types = System.Reflection.Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(PluginPath), "Plugin.Holder5.dll")).GetTypes();
+            Assert.True(typeof(AbstractAssemblyHolder).IsAssignableFrom(types[0]));
+        }
+    }
+}
