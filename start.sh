@@ -8,6 +8,7 @@ export SCANGW_HOME="${SCANGW_HOME:-$HOME/.scangw}"
 export SCANGW_SERVICES="${SCANGW_SERVICES:-$SCANGW_HOME/services}"
 export MONO_EVENTLOG_TYPE="${MONO_EVENTLOG_TYPE:-local:$SCANGW_HOME/eventlog}"
 export MONO_IOMAP=all
+export SAP_WS_JOURNAL="${SAP_WS_JOURNAL:-$SCANGW_HOME/sap-ws-journal.txt}" SAP_RFC_JOURNAL="${SAP_RFC_JOURNAL:-$SCANGW_HOME/sap-rfc-journal.txt}"
 export PATH="$here/stubs/bin:$PATH"
 mkdir -p "$SCANGW_HOME" "$SCANGW_SERVICES"
 [ -f "$here/002_ScanGW/src/bin/Debug/net48/ScanGW.exe" ] || dotnet build "$here/ScanGW.slnx" -v q >&2 || exit 1

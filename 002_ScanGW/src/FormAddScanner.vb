@@ -176,6 +176,9 @@ Public Class FormAddScanner
         If keyScanner.Connect() Then
             success = True
             keyScanner.Disconnect()
+            ' The name of the reader the search found at this address, else the address itself.
+            Dim found = ComboBoxScannerId.Items.OfType(Of KeyenceScanner.KeyenceScanner)().FirstOrDefault(Function(s) s.IpAddress = keyScanner.IpAddress)
+            scannerName = If(found IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(found.Name), found.Name, keyScanner.IpAddress)
         End If
         Return success
     End Function

@@ -1,0 +1,32 @@
+Imports System.Reflection
+
+''' <summary>
+''' Answers a dialog that the program opens modally, as a user would, once it shows.
+''' </summary>
+Public Module Dialogs
+    Public Sub WhenShown(Of T As Form)(answer As Action(Of T), Optional match As Func(Of T, Boolean) = Nothing)
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick,
+            Sub()
+                Dim form = Application.OpenForms.OfType(Of T)().LastOrDefault(Function(f) f.Visible AndAlso (match Is Nothing OrElse match(f)))
+                If form IsNot Nothing Then
+                    timer.Stop()
+                    answer(form)
+                End If
+            End Sub
+        timer.Start()
+    End Sub
+
+    ''' <summary>Answers the next message box with the button named, noting its text.</summary>
+    Public Sub WhenMessage(button As String, Optional texts As List(Of String) = Nothing)
+        WhenShown(Of Form)(
+            Sub(box)
+                texts?.Add(CStr(Field(box, "msgbox_text")))
+                CType(Field(box, "buttons"), Button()).First(Function(b) b IsNot Nothing AndAlso b.Text.Replace("&", "") = button).PerformClick()
+            End Sub, Function(f) f.GetType().Name = "MessageBoxForm")
+    End Sub
+
+    Public Function Field(target As Object, name As String) As Object
+        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
+    End Function
+End Module
