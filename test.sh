@@ -4,6 +4,8 @@
 cd "$(dirname "$0")"
 dotnet build ScanGW.slnx || exit 1
 results="$(mktemp -d)"
+# The program finds the sc.exe and cmd.exe stand-ins on PATH, as with start.sh.
+export PATH="$PWD/stubs/bin:$PATH"
 dotnet test LibraryTests/LibraryTests.csproj --no-build --logger "trx;LogFileName=$results/library.trx"
 packages="$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: *//')"
 xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
