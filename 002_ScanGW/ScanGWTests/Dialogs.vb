@@ -4,8 +4,17 @@ Imports System.Reflection
 ''' Answers a dialog that the program opens modally, as a user would, once it shows.
 ''' </summary>
 Public Module Dialogs
+    Private ReadOnly _waiting As New List(Of Timer)
+
+    ''' <summary>A test that failed before its dialog opened leaves no answer for the next one.</summary>
+    Public Sub ForgetAnswers()
+        _waiting.ForEach(Sub(t) t.Stop())
+        _waiting.Clear()
+    End Sub
+
     Public Sub WhenShown(Of T As Form)(answer As Action(Of T), Optional match As Func(Of T, Boolean) = Nothing)
         Dim timer As New Timer With {.Interval = 200}
+        _waiting.Add(timer)
         AddHandler timer.Tick,
             Sub()
                 Dim form = Application.OpenForms.OfType(Of T)().LastOrDefault(Function(f) f.Visible AndAlso (match Is Nothing OrElse match(f)))

@@ -5,10 +5,15 @@ Imports System.Threading
 ''' The configuration program's screens, driven through the forms' own code under a display.
 ''' </summary>
 Public Class FormsTests
+    Implements IDisposable
     Private ReadOnly texts As New List(Of String)
 
     Public Sub New()
         Init()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ForgetAnswers()
     End Sub
 
     Private Shared Function TableEntry(name As String) As String

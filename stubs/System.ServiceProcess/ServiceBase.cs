@@ -70,6 +70,9 @@ namespace System.ServiceProcess
                 ? folder
                 : Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".scangw", "services");
 
+        // The manager holds the services it started, and so their input stays open.
+        private static readonly List<Process> started = new List<Process>();
+
         public ServiceController(string name)
         {
             ServiceName = name;
@@ -125,6 +128,7 @@ namespace System.ServiceProcess
             if (Path.GetFileName(binPath).StartsWith("mono"))
                 arguments = "\"" + Assembly.GetEntryAssembly().Location + "\" " + arguments;
             var process = Process.Start(new ProcessStartInfo(binPath, arguments) { UseShellExecute = false, RedirectStandardInput = true });
+            started.Add(process);
             System.IO.File.WriteAllText(File(".pid"), process.Id.ToString());
         }
 
