@@ -38,8 +38,7 @@ Public Module TestEnvironment
                     {"MONO_EVENTLOG_TYPE", "local:" & Path.Combine(Work, "eventlog")},
                     {"KEYENCE_READER_PORT", ReaderPort.ToString()},
                     {"SAP_WS_JOURNAL", Path.Combine(Work, "ws-journal.txt")},
-                    {"SAP_RFC_JOURNAL", Path.Combine(Work, "rfc-journal.txt")},
-                    {"PATH", Path.Combine(Root, "stubs", "bin") & ":" & Environment.GetEnvironmentVariable("PATH")}}
+                    {"SAP_RFC_JOURNAL", Path.Combine(Work, "rfc-journal.txt")}}
                 Environment.SetEnvironmentVariable(setting.Key, setting.Value)
             Next
             StartStandIn("stubs/KeyenceReader/bin/Debug/net10.0/KeyenceReader.dll", Path.Combine(Root, "stubs/KeyenceReader/reader.settings"), ReaderPort)
