@@ -1,7 +1,10 @@
 using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.Linq;
+using System.Net.Sockets;
+using System.Text;
 using System.Threading;
+using System.Threading.Tasks;
 using TELMEDOR.Lib.Scanner;
 using TELMEDOR.Lib.Scanner.KeyenceScanner;
 using Xunit;
@@ -47,9 +50,10 @@ namespace LibraryTests
             scanner.Connect();
             scanner.Enable();
 
-            reader.Reader.Push("CODE-1");
-            Assert.True(WaitFor(() => scans.Contains("CODE-1")));
-            Assert.Contains("CODE-1", barcodes);
+            // A code given on the control port comes through byte for byte, decoded as UTF-8.
+            using (var control = new TcpClient("127.0.0.1", Port + 2)) control.GetStream().Write(Encoding.UTF8.GetBytes("Grüße\r"));
+            Assert.True(WaitFor(() => scans.Contains("Grüße")));
+            Assert.Contains("Grüße", barcodes);
 
             // The same data twice within 10 ms is one scan; heartbeat data and ERROR are no scans.
             reader.Reader.Push("TWICE\rTWICE");
@@ -57,7 +61,7 @@ namespace LibraryTests
             reader.Reader.Push("ERROR 42");
             reader.Reader.Push("LAST");
             Assert.True(WaitFor(() => scans.Contains("LAST")));
-            Assert.Equal(new[] { "CODE-1", "TWICE", "LAST" }, scans.ToArray());
+            Assert.Equal(new[] { "Grüße", "TWICE", "LAST" }, scans.ToArray());
             Assert.Contains("HeartBeat received.", infos);
             scanner.Disable();
             scanner.Disconnect();
@@ -128,15 +132,14 @@ namespace LibraryTests
         }
 
         [Fact]
-        public void DiscoveryListsTheReaderOfThisMachine()
+        public async Task DiscoveryListsTheReaderOfThisMachine()
         {
             using var reader = new TestReader();
             var found = new KeyenceScanner().DiscoverScanners().Cast<KeyenceScanner>().Single();
             Assert.Equal(("SR-TEST", "SR-2000", "127.0.0.1"), (found.Name, found.ScannerModel, found.IpAddress));
 
-            var task = new KeyenceScanner().DiscoverScannersAsync();
-            task.Start();
-            Assert.Equal("SR-TEST", task.Result.Cast<KeyenceScanner>().Single().Name);
+            var result = await new KeyenceScanner().DiscoverScannersAsync();
+            Assert.Equal("SR-TEST", result.Cast<KeyenceScanner>().Single().Name);
         }
 
         [Fact]
@@ -150,6 +153,11 @@ namespace LibraryTests
             reader.Reader.Push("IGNORED");
             Thread.Sleep(300);
             Assert.Empty(scans);
+            // Enabled again, the reader delivers scans again.
+            scanner.Enable();
+            reader.Reader.Push("RESUMED");
+            Assert.True(WaitFor(() => scans.Contains("RESUMED")));
+            scanner.Disable();
 
             Assert.True(scanner.Disconnect());
             Assert.False(scanner.Connected);

@@ -51,10 +51,20 @@ namespace LibraryTests
             var manager = new ScannerManager();
             var assembly = manager.LoadPlugin("Scanner.KeyenceScanner.dll");
             Assert.Same(assembly, manager.LoadPluginFromPath(PluginPath));
+            // Looking at the available plug-ins leaves the loaded one held.
+            manager.GetAvailablePlugins();
             Assert.Equal("KeyenceScanner", Assert.Single(manager.GetLoadedPlugins()).Name);
             Assert.Equal(1, manager.Count);
             Assert.True(manager.UnloadPlugin(assembly));
             Assert.Equal(0, manager.Count);
+
+            // A file name is the host folder's, whatever the working directory.
+            InOtherDirectory(() =>
+            {
+                manager.LoadPlugin("Scanner.KeyenceScanner.dll");
+                Assert.True(manager.UnloadPlugin("Scanner.KeyenceScanner.dll"));
+                Assert.Equal(0, manager.Count);
+            });
 
             Assert.True(manager.ReloadPlugins());
             Assert.Equal(1, manager.Count);
@@ -63,9 +73,29 @@ namespace LibraryTests
         }
 
         [Fact]
-        public void NoDialogAssemblyMeansNoWinForms()
+        public void WinFormsDialogIsLookedForBesideTheHost()
         {
-            Assert.False(new ScannerManager().ProvidesWinFormsFor(new KeyenceScanner()));
+            var manager = new ScannerManager();
+            Assert.False(manager.ProvidesWinFormsFor(new KeyenceScanner()));
+            var dialog = Path.Combine(Path.GetDirectoryName(PluginPath), "Scanner.KeyenceScanner.WinUI.dll");
+            File.Copy(PluginPath, dialog, true);
+            try
+            {
+                InOtherDirectory(() => Assert.True(manager.ProvidesWinFormsFor(new KeyenceScanner())));
+            }
+            finally
+            {
+                manager.UnloadPlugin("Scanner.KeyenceScanner.WinUI.dll");
+                File.Delete(dialog);
+            }
+        }
+
+        private static void InOtherDirectory(System.Action action)
+        {
+            var current = Directory.GetCurrentDirectory();
+            Directory.SetCurrentDirectory(Path.GetTempPath());
+            try { action(); }
+            finally { Directory.SetCurrentDirectory(current); }
         }
 
         [Fact]

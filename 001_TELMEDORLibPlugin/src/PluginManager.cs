@@ -189,8 +189,9 @@ namespace TELMEDOR.Lib.Plugin
 
         public bool UnloadPlugin(string filename)
         {
-            LoadedPlugins.RemoveAll(p => p.Location.ToLower() == Path.Combine(AppRoot, filename).ToLower());
-            return PluginManager<PluginType, PluginInformationType>.assemblyHolder.UnloadAssembly(filename);
+            var path = Path.Combine(AppRoot, filename);
+            LoadedPlugins.RemoveAll(p => p.Location.ToLower() == path.ToLower());
+            return PluginManager<PluginType, PluginInformationType>.assemblyHolder.UnloadAssembly(path);
         }
 
         public virtual PluginInformationType GetPluginInformation(Assembly assembly)
@@ -222,7 +223,7 @@ namespace TELMEDOR.Lib.Plugin
             // check for only DLL that has Plugin.WinUI prefix
             var name = pluginTypeName + "." + type.Name + ".WinUI.dll";
 
-            var exists = File.Exists(name);
+            var exists = File.Exists(Path.Combine(AppRoot, name));
             if (!exists)
             {
                 return false;

@@ -145,12 +145,14 @@ namespace TELMEDOR.Lib.Scanner
 
         public override ScannerInformation GetPluginInformationFromPath(string path)
         {
-            // The assembly is loaded only long enough to read its information and is unloaded
-            // before returning, so the returned Types and ScannerType refer to an unloaded
-            // assembly.
+            // An assembly not held yet is loaded only long enough to read its information and is
+            // unloaded before returning, so the returned Types and ScannerType then refer to an
+            // unloaded assembly; a plug-in loaded with LoadPlugin stays held.
+            var held = assemblyHolder.IsAssemblyLoaded(path);
             var assembly = assemblyHolder.LoadAssembly(path);
             var information = this.GetPluginInformation(assembly);
-            assemblyHolder.UnloadAssembly(assembly);
+            if (!held)
+                assemblyHolder.UnloadAssembly(assembly);
             return information;
         }
 

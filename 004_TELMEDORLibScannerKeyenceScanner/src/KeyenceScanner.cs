@@ -22,7 +22,7 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
         [JsonIgnore]
         private static ReaderSearcher ReaderSearcher { get; set; } = new();
         [JsonIgnore]
-        private readonly CancellationTokenSource cancellationTokenSource = new();
+        private CancellationTokenSource cancellationTokenSource = new();
         private readonly object ReaderAccessorLock = new();
 
         // Necessary Scanner information
@@ -389,11 +389,8 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
             return DiscoverScannersAsyncStatic();
         }
 
-        /// <summary>
-        /// The returned task is not started; the caller must call Start or nothing runs.
-        /// </summary>
         public Task<List<TELMEDOR.Lib.Scanner.Scanner>> DiscoverScannersAsyncStatic() {
-            return new Task<List<TELMEDOR.Lib.Scanner.Scanner>>(() => {
+            return Task.Run(() => {
                 return DiscoverScannersStatic();
             });
         }
@@ -403,10 +400,12 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
         }
 
         /// <summary>
-        /// Each call starts a new queue thread sharing the same token, and once the token is
-        /// cancelled by Disable any new thread exits at once.
+        /// Each call starts a new queue thread with a fresh token; the thread of an earlier call
+        /// is stopped, so Disable stops the one thread that runs.
         /// </summary>
         public override void Enable() {
+            cancellationTokenSource.Cancel();
+            cancellationTokenSource = new();
             Thread t = new(BarcodeQueueHandler);
             t.Start(cancellationTokenSource.Token);
             Enabled = true;

@@ -84,10 +84,10 @@ namespace KeyenceReader
             }) { IsBackground = true }.Start();
         }
 
-        private static IEnumerable<string> Lines(TcpClient client)
+        private static IEnumerable<byte[]> Lines(TcpClient client)
         {
             var stream = client.GetStream();
-            var line = new StringBuilder();
+            var line = new List<byte>();
             int b;
             while (true)
             {
@@ -95,10 +95,10 @@ namespace KeyenceReader
                 if (b < 0) yield break;
                 if (b == '\r' || b == '\n')
                 {
-                    if (line.Length > 0) yield return line.ToString();
+                    if (line.Count > 0) yield return line.ToArray();
                     line.Clear();
                 }
-                else line.Append((char)b);
+                else line.Add((byte)b);
             }
         }
 
@@ -108,7 +108,7 @@ namespace KeyenceReader
             lock (dataClients) commandClients.Add(client);
             using (client)
             {
-                foreach (var command in Lines(client))
+                foreach (var command in Lines(client).Select(Encoding.UTF8.GetString))
                 {
                     lock (Commands) Commands.Add(command);
                     var reply = Encoding.ASCII.GetBytes(Answer(command) + "\r");
