@@ -236,7 +236,8 @@ Public Class FormsTests
                                        End Sub)
         form.ButtonEdit.PerformClick()
         Assert.Equal("127.0.0.1 800 secret", listed.Single())
-        Dim index = form.ListBoxSapAccess.Items.IndexOf(" - OTHER")
+        ' The edit keeps the config's fields that the dialog does not show.
+        Dim index = form.ListBoxSapAccess.Items.IndexOf("TST - OTHER")
         Assert.True(index > -1)
         form.ListBoxSapAccess.SelectedIndex = index
         form.ButtonDelete.PerformClick()
@@ -248,17 +249,29 @@ Public Class FormsTests
     Public Sub BatchInputsListShowsUsersAndDeletes()
         Dim folder = Path.Combine(Work, "config", "TELMEDOR", "ScanGWK")
         Directory.CreateDirectory(folder)
-        Dim bdcFile = Path.Combine(folder, "listed.bdc")
-        BDC_CollectionSerialized.SaveXML(New BDC_data With {.TCode = "LISTED"}, bdcFile)
+        ' Three recordings of one transaction code, told apart by their field name.
+        For Each name In {"listed1", "listed2", "listed3"}
+            Dim bdc As New BDC_data With {.TCode = "LISTED"}
+            bdc.Add("P", "1", "X", name, "")
+            BDC_CollectionSerialized.SaveXML(bdc, Path.Combine(folder, name & ".bdc"))
+        Next
         Dim scanner = NewScanner("reader", EServiceAccess.BatchInput)
-        scanner.BatchInputConfigPath = bdcFile
+        scanner.BatchInputConfigPath = Path.Combine(folder, "listed2.bdc")
         Install(ServiceName & "BDC", scanner)
         Dim form As New FormBatchInputList()
         form.Show()
-        form.ListBoxBatchInput.SelectedItem = form.ListBoxBatchInput.Items.Cast(Of BDC_data)().First(Function(b) b.TCode = "LISTED")
+        Dim listed = Function() form.ListBoxBatchInput.Items.Cast(Of BDC_data)().Where(Function(b) b.TCode = "LISTED").ToList()
+        form.ListBoxBatchInput.SelectedItem = listed().First(Function(b) b.AllInstructions(0).FNAM = "listed2")
         Assert.Equal({ServiceName & "BDC - reader"}, form.ListBoxBatchInputAssociation.Items.Cast(Of String)().ToArray())
-        form.Button2.PerformClick()
-        Assert.False(File.Exists(bdcFile))
+        ' Each Delete removes the file of the selected recording, and only that one.
+        While listed().Count > 0
+            Dim selected = listed().Last()
+            Dim others = listed().Count - 1
+            form.ListBoxBatchInput.SelectedItem = selected
+            form.Button2.PerformClick()
+            Assert.False(File.Exists(Path.Combine(folder, selected.AllInstructions(0).FNAM & ".bdc")))
+            Assert.Equal(others, listed().Count)
+        End While
         form.Close()
     End Sub
 

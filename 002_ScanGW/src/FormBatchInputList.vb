@@ -7,6 +7,7 @@ Public Class FormBatchInputList
     Private Sub LoadBatchInputs()
         ListBoxBatchInput.Items.Clear()
         ListBoxBatchInputAssociation.Items.Clear()
+        batchInputs.Clear()
 
         Dim tmpInit As String = System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TELMEDOR", "ScanGWK")
         If Not Directory.Exists(tmpInit) Then
@@ -62,19 +63,7 @@ Public Class FormBatchInputList
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         If ListBoxBatchInput.SelectedIndex > -1 Then
-            Dim selectedBdc As BDC_data = Nothing
-            Dim selectedString As String = ListBoxBatchInput.Text
-
-
-            ' Matches on the displayed text, so with equal ToString values the first entry in
-            ' Hashtable order is taken.
-            For Each element As DictionaryEntry In batchInputs
-                Dim elementBdc As BDC_data = CType(element.Key, BDC_data)
-                If elementBdc.ToString = selectedString Then
-                    selectedBdc = elementBdc
-                    Exit For
-                End If
-            Next
+            Dim selectedBdc As BDC_data = CType(ListBoxBatchInput.SelectedItem, BDC_data)
 
             If Not IsNothing(selectedBdc) Then
                 Dim tmpPath As String = CStr(batchInputs(selectedBdc))

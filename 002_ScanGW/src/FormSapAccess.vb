@@ -39,7 +39,15 @@ Public Class FormSapAccess
             Dim selected As Sap.SapConfig = sapConfigs(ListBoxSapAccess.SelectedIndex)
             Dim sapConfig As Sap.SapConfig = New FormAddSapAccess().ShowDialog(selected)
             If Not Sap.SapConfig.IsEmpty(sapConfig) Then
-                sapConfig.SaveToFile(selected.Location)
+                ' The dialog hands back a new config with its six fields; the selected config takes
+                ' them and keeps its other fields.
+                selected.ApplicationServer = sapConfig.ApplicationServer
+                selected.Client = sapConfig.Client
+                selected.Language = sapConfig.Language
+                selected.SysNum = sapConfig.SysNum
+                selected.Suser = sapConfig.Suser
+                selected.SapPassword = sapConfig.SapPassword
+                selected.SaveToFile(selected.Location)
             End If
             RefreshConfigs()
         End If
