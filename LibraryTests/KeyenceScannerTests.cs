@@ -164,5 +164,18 @@ namespace LibraryTests
             scanner.Dispose();
             Assert.True(WaitFor(() => reader.Reader.CommandLinks == 0));
         }
+
+        [Fact]
+        public void DisposeOfAnEnabledScannerEndsItsQueueAndItsLink()
+        {
+            using var reader = new TestReader(s => s["225"] = "1");
+            var scanner = NewScanner();
+            scanner.Connect();
+            scanner.Enable();
+            scanner.Dispose();
+            // Past the heartbeat's interval and margin (1 s + 5 s) no check misses it and reconnects.
+            Assert.False(WaitFor(() => infos.Any(i => i.StartsWith("Stopped receiving heartbeats")), 8));
+            Assert.Equal(0, reader.Reader.CommandLinks);
+        }
     }
 }

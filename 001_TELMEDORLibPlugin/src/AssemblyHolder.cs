@@ -66,6 +66,13 @@ namespace TELMEDOR.Lib.Plugin
         private Dictionary<string, AppDomain> appDomains
             = new Dictionary<string, AppDomain>();
 
+        // Assemblies loaded from bytes report no file location of their own, so the path each one
+        // was loaded from is kept here for the path searches.
+        private readonly Dictionary<Assembly, string> loadedPaths = new Dictionary<Assembly, string>();
+
+        private string LocationOf(Assembly assembly)
+            => loadedPaths.TryGetValue(assembly, out var path) ? path : assembly.Location;
+
         private AppDomain GetDomain(string domain)
         {
             if (domain is null)
@@ -126,7 +133,7 @@ namespace TELMEDOR.Lib.Plugin
 
                 foreach(var assembly in appdomain.GetAssemblies())
                 {
-                    if (assembly.Location.ToLower().Equals(path))
+                    if (LocationOf(assembly).ToLower().Equals(path))
                     {
                         foundAssembly = assembly;
                     }
@@ -140,9 +147,11 @@ namespace TELMEDOR.Lib.Plugin
             #endregion
 
             var domain = GetDomain(assemblyName);
-            // Loads from bytes, so no file handle stays open on the path; the loaded assembly may
-            // then report an empty Location, which the path search above relies on.
-            return domain.Load(LoadAssemblyBytes(path));
+            // Loads from bytes, so no file handle stays open on the path; the path is kept for the
+            // searches, since the loaded assembly may report an empty or another Location.
+            var loaded = domain.Load(LoadAssemblyBytes(path));
+            loadedPaths[loaded] = path;
+            return loaded;
         }
 
         public override bool UnloadAssembly(Assembly assembly)
@@ -190,7 +199,7 @@ namespace TELMEDOR.Lib.Plugin
                 var assemblies = ad.GetAssemblies();
                 foreach (var a in assemblies)
                 {
-                    if (a.Location.ToLower() == path.ToLower())
+                    if (LocationOf(a).ToLower() == path.ToLower())
                     {
                         return true;
                     }

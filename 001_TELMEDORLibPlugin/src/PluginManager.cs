@@ -276,9 +276,8 @@ namespace TELMEDOR.Lib.Plugin
             if (isString)
             {
                 var matchingType = types.FirstOrDefault(t => t.Name.Contains(obj.ToString()));
-                // Throws when no available plugin has a type of that name, because GetPluginByName
-                // then returns null.
-                var pluginType2 = GetPluginByName(obj.ToString()).GetType();
+                // Null when no available plugin has a type of that name; no dialog then matches.
+                var pluginType2 = GetPluginByName(obj.ToString())?.GetType();
                 #region registration dialog
                 if (matchingType != null)
                 {
@@ -289,7 +288,7 @@ namespace TELMEDOR.Lib.Plugin
                     {
                         var parameterInfos = method.GetParameters();
                         if (method.Name == "ShowDialog" && parameterInfos.Length == 1 &&
-                            parameterInfos[0].ParameterType.FullName == pluginType2.FullName)
+                            parameterInfos[0].ParameterType.FullName == pluginType2?.FullName)
                         {
                             // Passes a single null argument, so the dialog starts without an
                             // existing plugin object.

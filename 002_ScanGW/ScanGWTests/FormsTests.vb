@@ -88,6 +88,13 @@ Public Class FormsTests
                 WhenMessage("OK", texts)
                 f.ButtonAdd.PerformClick()
                 f.TextBoxTriggerInterval.Text = "2000"
+                ' A reader picked, then the window closed by its frame: no scanner is added.
+                WhenShown(Of FormAddScanner)(Sub(s)
+                                                 s.ComboBoxScannerId.SelectedIndex = 0
+                                                 s.Close()
+                                             End Sub)
+                f.Button1.PerformClick()
+                texts.Add("scanners after a frame close: " & f.ListBoxScanner.Items.Count)
                 WhenShown(Of FormAddScanner)(
                     Sub(s)
                         texts.Add("listed " & String.Join(",", s.ComboBoxScannerId.Items.Cast(Of TELMEDOR.Lib.Scanner.KeyenceScanner.KeyenceScanner)().Select(Function(k) k.Name)))
@@ -109,7 +116,7 @@ Public Class FormsTests
 
         Assert.Equal("ScanGWK1", serviceAlias)
         Assert.Equal({"Test Trigger is activated but the entered interval is invalid. Please enter a valid interval for the Test Trigger.",
-                      "listed SR-STANDIN", "Scanner SR-STANDIN found!",
+                      "scanners after a frame close: 0", "listed SR-STANDIN", "Scanner SR-STANDIN found!",
                       "No custom name is provided. Do you want to use the scanners default name 'SR-STANDIN'?"}, texts)
         Dim stored As New ServiceInformation(info.ServiceName)
         Assert.Equal(("ScanGWK1", MRegistry.ELogLevel.All, True, 2000), (stored.ServiceAlias, stored.LogLevel, stored.TestTrigger, stored.TriggerInterval))
@@ -193,6 +200,18 @@ Public Class FormsTests
                 Next
                 Invoke(f, "rebuildGrid")
                 f.gridBDCdata.CurrentRowIndex = 2
+                ' Closed by its frame, the conversion dialog leaves the value; an empty match
+                ' number is the first match.
+                WhenShown(Of frmSelectConversion)(Sub(c) c.Close())
+                f.btnSetValue.PerformClick()
+                Dim kept = CStr(f.gridBDCdata.Item(2, 4))
+                WhenShown(Of frmSelectConversion)(Sub(c)
+                                                      c.txtRegExN.Text = ""
+                                                      WhenMessage("OK", texts)
+                                                      c.btnRegExN.PerformClick()
+                                                  End Sub)
+                f.btnSetValue.PerformClick()
+                texts.Add(kept & " " & CStr(f.gridBDCdata.Item(2, 4)))
                 WhenShown(Of frmSelectConversion)(Sub(c)
                                                       c.txtRegEx.Text = "\d+"
                                                       c.txtRegExN.Text = "2"
@@ -210,7 +229,7 @@ Public Class FormsTests
         Dim scanner = New FormBatchInput().ShowDialog(NewScanner("reader", EServiceAccess.BatchInput))
 
         Assert.Equal(("MIGO", "%REGEX:1%\d+", "TST - SCANUSER", "Called  S 00 344 SAPLMIGO 0001   S 00 001 MIGO 2  "), shown)
-        Assert.Equal("Conversion result: 22", texts.Single())
+        Assert.Equal({"First Match number = 1", "123 %REGEX:0%[0-9]{1,10}", "Conversion result: 22"}, texts)
         Assert.Contains("|||GODYNPRO-MAT_DOC|22", Journal("rfc-journal.txt"))
         Assert.Equal(sapFile, scanner.SapAccessConfigPath)
         Assert.Equal("%REGEX:1%\d+", BDC_CollectionSerialized.LoadXML(scanner.BatchInputConfigPath).AllInstructions(2).FVAL)

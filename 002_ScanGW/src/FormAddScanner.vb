@@ -3,7 +3,8 @@ Imports System.Net
 
 Public Class FormAddScanner
 
-    Dim isCanceled As Boolean = False
+    ' Only the Add handler clears it, so a close by the window frame counts as cancel.
+    Dim isCanceled As Boolean = True
 
     Dim _syncContext As WindowsFormsSynchronizationContext = Nothing
 

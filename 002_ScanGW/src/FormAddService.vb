@@ -38,7 +38,8 @@ Public Class FormAddService
         If Not IsNothing(pService) Then
             Me.ButtonAdd.Text = "Save"
             givenServiceInformation = pService
-            internalScanners = pService.ScannerIds
+            ' A copy, so edits that end in Cancel leave the given service's scanners as they were.
+            internalScanners = New List(Of Scanner)(pService.ScannerIds)
             ' Selecting the first scanner here raises SelectedIndexChanged, which sets ComboBox1
             ' from that scanner's Access.
             RefreshScanners()
@@ -126,7 +127,7 @@ Public Class FormAddService
             .RedirectStandardOutput = True,
             .UseShellExecute = False
         }
-        Dim proc As New Process With {
+        Using proc As New Process With {
             .StartInfo = myProcessStartInfo
         }
         proc.Start()
@@ -140,6 +141,7 @@ Public Class FormAddService
         ' Output is read only after cmd.exe has exited. "/c" makes cmd run the command and then
         ' exit, so this loop ends.
         Return proc.StandardOutput.ReadToEnd()
+        End Using
     End Function
 
     ''' <summary>

@@ -37,6 +37,8 @@ Public Class FormBatchInput
         OpenFileDialog1.FileName = "*.txt" ' Standardname
 
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
+            ' The form may have been closed while the dialog was open: there is nothing to fill.
+            If Not IsHandleCreated Then Return
 
             ' The old steps are cleared before reading, so a file that fails part way leaves only
             ' the lines read before the error.
@@ -63,7 +65,8 @@ Public Class FormBatchInput
 
         End If
         ' This runs even when the dialog is cancelled, so the grid is rebuilt from the current
-        ' data.
+        ' data, unless the form has been closed meanwhile.
+        If Not IsHandleCreated Then Return
         Me.Invoke(New MethodInvoker(Sub()
                                         rebuildGrid()
                                     End Sub))
@@ -161,6 +164,8 @@ Public Class FormBatchInput
 
     Private Sub btnSetValue_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetValue.Click
         Dim index As Integer = Me.gridBDCdata.CurrentRowIndex
+        ' Without a marked line (nothing imported yet) there is no value to replace.
+        If index < 0 Then Return
         Dim x As String
         Dim sfrm As New frmSelectConversion
         sfrm.ShowDialog()
@@ -170,10 +175,12 @@ Public Class FormBatchInput
             ' "-" leaves the row unchanged.
             gridBDCdata.Item(index, 4) = sfrm.contype & sfrm.regextxt
         End If
+        sfrm.Dispose()
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim index As Integer = Me.gridBDCdata.CurrentRowIndex
+        If index < 0 Then Return
         Dim x As String
         ' Applies the conversion stored in the fifth column of the marked row to the test value.
         x = ClassRFC.interpret(CStr(gridBDCdata.Item(index, 4)), txtValue.Text)

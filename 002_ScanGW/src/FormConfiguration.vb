@@ -49,7 +49,7 @@ Public Class FormConfiguration
         Dim serviceIndex As Integer = 0
 
         Dim currentvalue = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\TELMEDOR\ScanGWK\")
-
+        currentvalue.Close()
 
         For i As Integer = 0 To allServices.Length - 1
 
@@ -147,19 +147,23 @@ Public Class FormConfiguration
                         Dim proc As New Process()
                         proc.StartInfo = New ProcessStartInfo("sc.exe", arguments)
                         proc.StartInfo.CreateNoWindow = True
-                        ' The "runas" verb asks Windows for elevation. The process is not waited
-                        ' on, so the registry subtree below is removed right after sc.exe is
-                        ' launched, whatever its outcome.
+                        ' The "runas" verb asks Windows for elevation. The registry subtree below
+                        ' is removed only once sc.exe has deleted the service.
                         proc.StartInfo.Verb = "runas"
                         proc.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
-                        proc.Start()
                         Try
-                            Dim currentvalue = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\TELMEDOR\ScanGWK\")
-                            ' Any error while removing the service's registry subtree, for example
-                            ' when it does not exist, is ignored.
-                            currentvalue.DeleteSubKeyTree(servicetodelete.ServiceName)
-
+                            proc.Start()
+                            proc.WaitForExit()
+                            If proc.ExitCode = 0 Then
+                                Dim currentvalue = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\TELMEDOR\ScanGWK\")
+                                currentvalue.DeleteSubKeyTree(servicetodelete.ServiceName)
+                                currentvalue.Close()
+                            End If
                         Catch ex As Exception
+                            ' A declined elevation, or an error while removing the service's
+                            ' registry subtree, for example when it does not exist, is ignored.
+                        Finally
+                            proc.Dispose()
 
                         End Try
                     End If
@@ -208,7 +212,11 @@ Public Class FormConfiguration
             Dim x As New ServiceProcess.ServiceController(selectedService.ServiceName)
             ' Stop is sent only to a running service. In every case the list is still refreshed.
             If x.Status = ServiceProcess.ServiceControllerStatus.Running Then
-                x.Stop()
+                Try
+                    x.Stop()
+                Catch ex As Exception
+                    MsgBox("Service could not be stopped.")
+                End Try
             End If
         End If
         Threading.Thread.Sleep(2000)

@@ -59,16 +59,19 @@ Public Class FormLog
                 Else
                     If tEventLog.Entries(ii).Message.ToUpper.StartsWith(_information.ServiceName.ToUpper) Then
                         Dim tMessage As String = tEventLog.Entries(ii).Message
-                        ' Replace is case-sensitive and removes every occurrence of the name.
-                        ' Substring(1) then drops the single separator character that followed it.
-                        tMessage = tMessage.Replace(_information.ServiceName, "")
-                        tMessage = tMessage.Substring(1)
+                        ' The leading name is cut off, in whatever case it was written, and then
+                        ' the single separator character that followed it, if any.
+                        tMessage = tMessage.Substring(_information.ServiceName.Length)
+                        If tMessage.Length > 0 Then tMessage = tMessage.Substring(1)
                         ListView1.Items.Add(tMessage).SubItems.Add(tEventLog.Entries(ii).TimeWritten.ToString("dd.MM.yyyy HH:mm:ss"))
 
                     End If
                 End If
             Next
         End If
+        For Each log As EventLog In tEventLogs
+            log.Dispose()
+        Next
 
     End Sub
 

@@ -208,7 +208,9 @@ Public Module MRegistry
                         entry.Port = CType(sc.GetValue("port"), String)
                         result.Add(entry)
                     End If
+                    sc.Close()
                 Next
+                k.Close()
 
                 Return result
             Catch ex As Exception
@@ -237,7 +239,9 @@ Public Module MRegistry
                     entry.IpAddress = CType(sc.GetValue("ipaddress"), String)
                     entry.Port = CType(sc.GetValue("port"), String)
                     result.Add(entry)
+                    sc.Close()
                 Next
+                k.Close()
 
                 Return result
             Catch ex As Exception
@@ -255,9 +259,9 @@ Public Module MRegistry
     Public ReadOnly Property WebService(ByVal pScannerName As String) As String
         Get
             Try
-                ' An unknown scanner name creates an empty subkey and returns Nothing. A null name
-                ' throws and returns "".
-                Return CType(regKey.CreateSubKey("scanner").CreateSubKey(pScannerName).GetValue("webservice"), String)
+                ' An unknown scanner name, with no subkey to open, or a null name throws and
+                ' returns "".
+                Return CType(regKey.CreateSubKey("scanner").OpenSubKey(pScannerName).GetValue("webservice"), String)
             Catch ex As Exception
                 Return ""
             End Try

@@ -135,8 +135,8 @@ Public Class Sap
     End Function
 
     ''' <summary>
-    ''' Copies the connection's current properties into a new file. It returns True whatever
-    ''' SaveToFile reports.
+    ''' Copies the connection's current properties into a new file and returns what SaveToFile
+    ''' reports.
     ''' </summary>
     Public Function SaveData() As Boolean
 
@@ -162,8 +162,7 @@ Public Class Sap
         ' The name uses a timestamp to the second. For example, server "srv01" and user "SCAN"
         ' give sap_srv01_SCAN_<yyyyMMddHHmmss>.sapc. Two saves in the same second write to the
         ' same path.
-        lSapConfig.SaveToFile(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TELMEDOR", "ScanGWK", "sap_" & lSapConfig.ApplicationServer & "_" & lSapConfig.Suser & "_" & Now.ToString("yyyyMMddHHmmss") & ".sapc"))
-        Return True
+        Return lSapConfig.SaveToFile(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TELMEDOR", "ScanGWK", "sap_" & lSapConfig.ApplicationServer & "_" & lSapConfig.Suser & "_" & Now.ToString("yyyyMMddHHmmss") & ".sapc"))
     End Function
 
 
@@ -337,7 +336,7 @@ Public Class Sap
         End Get
     End Property
 
-    Public ReadOnly Property Connection As String
+    Public ReadOnly Property Connection As Object
         Get
             Return _sapconnection
         End Get

@@ -310,6 +310,8 @@ Public Class Service1
                 Exit Do
             End If
 
+            ' Without a licence OnStart connected no scanner, so there is none to address.
+            If Scanners.Count = 0 Then Continue Do
             If (line.StartsWith("t")) Then
                 Scanners(0).TriggerOn()
             End If
@@ -381,9 +383,12 @@ Public Class Service1
                         lst.RemoveAt(0)
                         proc.StartInfo = New ProcessStartInfo(clArgs(0), Join(lst.ToArray, " "))
                         ' The "runas" verb asks Windows for elevation. The current instance then
-                        ' ends whatever the answer.
+                        ' ends whatever the answer, also when the elevation is declined.
                         proc.StartInfo.Verb = "runas"
-                        proc.Start()
+                        Try
+                            proc.Start()
+                        Catch ex As System.ComponentModel.Win32Exception
+                        End Try
                         End
                     Else
                         End

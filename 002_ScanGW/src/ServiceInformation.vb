@@ -184,6 +184,7 @@ Public Class ServiceInformation
             ' waits for sc.exe; its exit code is not read.
             loProcess.Start()
             loProcess.WaitForExit()
+            loProcess.Dispose()
         Else
             Dim lsCommand As String = String.Format("config {0} start= {1}", lsServiceArg, lsStartType)
 
@@ -193,6 +194,7 @@ Public Class ServiceInformation
             loProcess.StartInfo.Verb = "runas"
             loProcess.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
             loProcess.Start()
+            loProcess.Dispose()
         End If
 
         If pRestartOnFailure Then
@@ -207,6 +209,7 @@ Public Class ServiceInformation
             loProcess.StartInfo.Verb = "runas"
             loProcess.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
             loProcess.Start()
+            loProcess.Dispose()
 
         Else
 
@@ -219,6 +222,7 @@ Public Class ServiceInformation
             loProcess.StartInfo.Verb = "runas"
             loProcess.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
             loProcess.Start()
+            loProcess.Dispose()
 
         End If
 
@@ -308,6 +312,7 @@ Public Class ServiceInformation
 
         Next
 
+        loSubKeyScanner.Close()
         loSubKey.Flush()
         loSubKey.Close()
 
@@ -375,8 +380,12 @@ Public Class ServiceInformation
                     loScanner.Access = EServiceAccess.BatchInput
                 End If
                 Me._scannerids.Add(loScanner)
+                loSubKeyDetailsScanner.Close()
             Next
+            loSubKeyScanner.Close()
         End If
+        loSubKeyBase.Close()
+        loSubKey.Close()
 
     End Sub
 

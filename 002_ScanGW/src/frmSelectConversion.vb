@@ -1,10 +1,10 @@
 Imports System.Text.RegularExpressions
 ''' <summary>
-''' The result is read from contype and regextxt after the dialog closes. "-" marks Cancel; closing
-''' by the window frame leaves both Nothing.
+''' The result is read from contype and regextxt after the dialog closes. "-" marks Cancel, also
+''' for a close by the window frame.
 ''' </summary>
 Public Class frmSelectConversion
-    Public contype As String
+    Public contype As String = "-"
     Public regextxt As String
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCopy.Click
@@ -23,8 +23,9 @@ Public Class frmSelectConversion
         Dim matn As Integer
         ' The box is 1-based and the stored index 0-based: "3" gives matn 2 and contype
         ' "%REGEX:2%".
-        matn = txtRegExN.Text - 1
-        ' Zero or negative input falls back to the first match and resets the box to 1.
+        matn = Val(txtRegExN.Text) - 1
+        ' Zero, negative, empty or non-numeric input falls back to the first match and resets the
+        ' box to 1.
         If matn < 0 Then
             MsgBox("First Match number = 1")
             txtRegExN.Text = 1

@@ -150,10 +150,13 @@ namespace TELMEDOR.Lib.Scanner
             // unloaded assembly; a plug-in loaded with LoadPlugin stays held.
             var held = assemblyHolder.IsAssemblyLoaded(path);
             var assembly = assemblyHolder.LoadAssembly(path);
-            var information = this.GetPluginInformation(assembly);
-            if (!held)
-                assemblyHolder.UnloadAssembly(assembly);
-            return information;
+            try {
+                return this.GetPluginInformation(assembly);
+            } finally {
+                // Also when reading the information throws.
+                if (!held)
+                    assemblyHolder.UnloadAssembly(assembly);
+            }
         }
 
         public override ScannerInformation GetPluginInformation(Assembly assembly)

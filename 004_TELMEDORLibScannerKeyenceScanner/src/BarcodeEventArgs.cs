@@ -17,13 +17,12 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
         }
 
         /// <summary>
-        /// The verbatim string keeps the \n as literal characters and includes the line breaks and
-        /// indentation.
+        /// One line for each field.
         /// </summary>
         public override string ToString() {
-            return $@"ScannerName: {ScannerName}\n
-                ScannerIpAddress: {ScannerIpAddress}\n
-                ScanData: {ScanData}\n";
+            return $"ScannerName: {ScannerName}\n" +
+                $"ScannerIpAddress: {ScannerIpAddress}\n" +
+                $"ScanData: {ScanData}\n";
         }
     }
 }

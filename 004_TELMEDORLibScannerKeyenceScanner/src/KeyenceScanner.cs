@@ -12,8 +12,8 @@ using System.Threading.Tasks;
 
 namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
     /// <summary>
-    /// Keyence reader driver; all ReaderAccessor use on the receive path, connect and heartbeat
-    /// check is serialized through ReaderAccessorLock.
+    /// Keyence reader driver; all ReaderAccessor use on the receive path, connect and connectivity
+    /// checks is serialized through ReaderAccessorLock.
     /// </summary>
     public sealed class KeyenceScanner : TELMEDOR.Lib.Scanner.Scanner {
         #region Members and Properties
@@ -210,7 +210,7 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
         }
 
         /// <summary>
-        /// Disposes the old accessor and reuses the same instance, then refetches settings only on
+        /// Disposes the old accessor and connects a new one, then refetches settings only on
         /// success; the heartbeat timer is reset either way so the checker does not fire at once.
         /// </summary>
         public override bool Connect() {
@@ -218,7 +218,7 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
                 ReaderAccessor.Disconnect();
                 ReaderAccessor.Dispose();
 
-                ReaderAccessor.IpAddress = IpAddress;
+                ReaderAccessor = new ReaderAccessor(IpAddress);
                 Connected = ReaderAccessor.Connect(ReceiveData);
             }
 
@@ -396,6 +396,8 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
         }
 
         public override void Dispose() {
+            // The queue thread ends too, so it neither polls nor reconnects the disposed reader.
+            cancellationTokenSource.Cancel();
             ReaderAccessor.Dispose();
         }
 
@@ -533,24 +535,26 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
                 // HeartBeat is active so we do not need to check connectivity withouth it
                 return;
             }
-            if (DateTime.Now.Subtract(LastDataInput).TotalMinutes > MaxTimeBetweenInput) {
-                // Check when the last reconnect try was and skip if there havent been 5 seconds in between
-                if (DateTime.Now.Subtract(latestReconnectTry) < timeBetweenReconnects) {
-                    return;
-                }
+            lock (ReaderAccessorLock) {
+                if (DateTime.Now.Subtract(LastDataInput).TotalMinutes > MaxTimeBetweenInput) {
+                    // Check when the last reconnect try was and skip if there havent been 5 seconds in between
+                    if (DateTime.Now.Subtract(latestReconnectTry) < timeBetweenReconnects) {
+                        return;
+                    }
 
-                SendInformation($"Did not receive any scans for {MaxTimeBetweenInput:N0} minutes. checking connectivity...");
-                // Reading the IP address setting serves only as a harmless probe that the reader
-                // answers.
-                ScannerReturnValue<string> value = ReadSetting<string>(ScannerSetting.IpAddress, false);
-                if (value.Success) {
-                    SendInformation("Scanner is responsive!");
-                    LastDataInput = DateTime.Now;
-                    return;
-                }
+                    SendInformation($"Did not receive any scans for {MaxTimeBetweenInput:N0} minutes. checking connectivity...");
+                    // Reading the IP address setting serves only as a harmless probe that the reader
+                    // answers.
+                    ScannerReturnValue<string> value = ReadSetting<string>(ScannerSetting.IpAddress, false);
+                    if (value.Success) {
+                        SendInformation("Scanner is responsive!");
+                        LastDataInput = DateTime.Now;
+                        return;
+                    }
 
-                SendInformation("Scanner did not respond to read. (CheckConnectivityWithoutHeartBeat)");
-                HandleReconnect(ReaderAccessor.LastErrorInfo);
+                    SendInformation("Scanner did not respond to read. (CheckConnectivityWithoutHeartBeat)");
+                    HandleReconnect(ReaderAccessor.LastErrorInfo);
+                }
             }
         }
 

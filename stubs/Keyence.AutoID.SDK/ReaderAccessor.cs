@@ -27,6 +27,7 @@ namespace Keyence.AutoID.SDK
         private readonly object commandLock = new object();
         private TcpClient command;
         private TcpClient data;
+        private bool disposed;
 
         public string IpAddress { get; set; }
         public ErrorCode LastErrorInfo { get; private set; } = ErrorCode.Success;
@@ -38,8 +39,13 @@ namespace Keyence.AutoID.SDK
             IpAddress = ipAddress;
         }
 
+        /// <summary>
+        /// A disposed accessor connects no more; a new one takes its place.
+        /// </summary>
         public bool Connect(Action<byte[]> receive)
         {
+            if (disposed)
+                throw new ObjectDisposedException(nameof(ReaderAccessor));
             Disconnect();
             try
             {
@@ -146,6 +152,7 @@ namespace Keyence.AutoID.SDK
 
         public void Dispose()
         {
+            disposed = true;
             Disconnect();
         }
     }
