@@ -76,6 +76,8 @@ namespace LibraryTests
             {
                 if (e.Info.StartsWith("Setting read: HeartBeatReset"))
                 {
+                    // The reader takes the data link on a thread of its own.
+                    WaitFor(() => reader.Reader.DataLinks > 0);
                     reader.Reader.Push("EARLY");
                     WaitFor(() => infos.Any(i => i.StartsWith("Received data before")), 2);
                 }
@@ -122,6 +124,7 @@ namespace LibraryTests
             reader.Start();
             Assert.True(WaitFor(() => infos.Contains("Reconnect was successful"), 15));
             Assert.Contains("Refetching scanner settings...", infos);
+            Assert.True(WaitFor(() => infos.Count(i => i.StartsWith("Finished fetching")) == 2 && reader.Reader.DataLinks > 0));
             reader.Reader.Push("AFTER");
             Assert.True(WaitFor(() => scans.Contains("AFTER")));
 

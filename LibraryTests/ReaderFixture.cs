@@ -1,6 +1,8 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
 using System.Threading;
 using KeyenceReader;
 using Xunit;
@@ -10,11 +12,12 @@ using Xunit;
 namespace LibraryTests
 {
     /// <summary>
-    /// A reader stand-in on this test run's own port, with settings each test may change.
+    /// A reader stand-in on this test run's own ports, free when the run starts, with settings each
+    /// test may change.
     /// </summary>
     public sealed class TestReader : IDisposable
     {
-        public const int Port = 9213;
+        public static readonly int Port = FreePorts();
         public Reader Reader { get; private set; }
         public Dictionary<string, string> Settings { get; } = new Dictionary<string, string>
         {
@@ -36,6 +39,29 @@ namespace LibraryTests
         }
 
         public void Dispose() => Reader.Stop();
+
+        // Command, data and control port: another run's reader on them would take some of the links.
+        private static int FreePorts()
+        {
+            while (true)
+            {
+                var first = new TcpListener(IPAddress.Loopback, 0);
+                first.Start();
+                int port = ((IPEndPoint)first.LocalEndpoint).Port;
+                first.Stop();
+                try
+                {
+                    foreach (var next in new[] { port + 1, port + 2 })
+                    {
+                        var listener = new TcpListener(IPAddress.Loopback, next);
+                        listener.Start();
+                        listener.Stop();
+                    }
+                    return port;
+                }
+                catch (SocketException) { }
+            }
+        }
 
         public static bool WaitFor(Func<bool> condition, int seconds = 5)
         {

@@ -73,6 +73,7 @@ Public Class FormConfiguration
                     Case Else
                         xStr = "N/A"
                 End Select
+                x.Dispose()
                 ' Rows and servicesInformation are added in the same order, so a row index equals
                 ' the list index used when the selection is restored below.
                 ListView1.Items.Add(ServiceInfo.ServiceAlias).SubItems.Add(xStr)
@@ -84,6 +85,9 @@ Public Class FormConfiguration
             End If
 
 
+        Next
+        For Each service In allServices
+            service.Dispose()
         Next
         If servicesInformation.Count = 0 Then
             ListBox1.Items.Clear()

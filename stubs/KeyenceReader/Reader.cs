@@ -26,6 +26,7 @@ namespace KeyenceReader
 
         public List<string> Commands { get; } = new List<string>();
         public int CommandLinks => commandLinks;
+        public int DataLinks { get { lock (dataClients) return dataClients.Count; } }
         private int commandLinks;
 
         public Reader(Dictionary<string, string> settings)

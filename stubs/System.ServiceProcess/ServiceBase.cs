@@ -63,7 +63,7 @@ namespace System.ServiceProcess
         }
     }
 
-    public class ServiceController
+    public class ServiceController : Component
     {
         public static string Table
             => Environment.GetEnvironmentVariable("SCANGW_SERVICES") is string folder && folder != ""
