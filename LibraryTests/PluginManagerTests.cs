@@ -33,6 +33,11 @@ namespace LibraryTests
             var info = manager.GetPluginInformation(typeof(KeyenceScanner).Assembly);
             Assert.True(info.Available);
             Assert.Equal("Scanner.KeyenceScanner.dll", info.FileName);
+
+            // An assembly without a type of its name throws, and is not held afterwards.
+            var other = Path.Combine(Path.GetDirectoryName(PluginPath), "KeyenceReader.dll");
+            Assert.ThrowsAny<System.Exception>(() => manager.GetPluginInformationFromPath(other));
+            Assert.False(manager.UnloadPlugin(other));
         }
 
         [Fact]
@@ -78,15 +83,20 @@ namespace LibraryTests
             var manager = new ScannerManager();
             Assert.False(manager.ProvidesWinFormsFor(new KeyenceScanner()));
             var dialog = Path.Combine(Path.GetDirectoryName(PluginPath), "Scanner.KeyenceScanner.WinUI.dll");
+            var other = Path.Combine(Path.GetDirectoryName(PluginPath), "Scanner.Other.WinUI5.dll");
             File.Copy(PluginPath, dialog, true);
             try
             {
                 InOtherDirectory(() => Assert.True(manager.ProvidesWinFormsFor(new KeyenceScanner())));
+                // A dialog file for a type name that no plug-in has shows nothing.
+                File.Copy(PluginPath, other, true);
+                Assert.Null(manager.DisplayWinFormsFor("Other"));
             }
             finally
             {
                 manager.UnloadPlugin("Scanner.KeyenceScanner.WinUI.dll");
                 File.Delete(dialog);
+                File.Delete(other);
             }
         }
 

@@ -139,6 +139,16 @@ Public Class FormsTests
     Public Sub EditServiceShowsAndSavesItsSettings()
         Dim name = ServiceName & "EDIT"
         Install(name, NewScanner("reader", EServiceAccess.WebService), testTrigger:=True)
+        ' A scanner removed in an edit that ends in Cancel stays the service's.
+        Dim service As New ServiceInformation(name)
+        WhenShown(Of FormAddService)(
+            Sub(f)
+                f.ListBoxScanner.SelectedIndex = 0
+                f.Button2.PerformClick()
+                f.ButtonCancel.PerformClick()
+            End Sub)
+        Call New FormAddService(service).ShowDialog()
+        Assert.Single(service.ScannerIds)
         Dim shown As Object = Nothing
         WhenShown(Of FormAddService)(
             Sub(f)
@@ -195,6 +205,18 @@ Public Class FormsTests
         Dim shown As Object = Nothing
         WhenShown(Of FormBatchInput)(
             Sub(f)
+                ' Before an import the grid has no line: no conversion to choose, nothing to simulate.
+                WhenShown(Of frmSelectConversion)(Sub(c)
+                                                      texts.Add("conversion on an empty grid")
+                                                      c.Close()
+                                                  End Sub)
+                f.btnSetValue.PerformClick()
+                ForgetAnswers()
+                Try
+                    f.Button2.PerformClick()
+                Catch ex As Exception
+                    texts.Add(ex.GetType().Name)
+                End Try
                 For Each line In recording
                     Invoke(f, "InterpretLine", line, Field(f, "bdcd"))
                 Next
@@ -316,12 +338,13 @@ Public Class FormsTests
         Dim name = ServiceName & "LOG"
         Install(name, NewScanner("reader", EServiceAccess.WebService))
         EventLog.WriteEntry("Keyence Scanner Service", name & ":Scanner:reader;scan:LOGGED")
+        EventLog.WriteEntry("Keyence Scanner Service", name.ToLower() & ":Stopped " & name)
         Dim complete As New FormLog(Nothing)
         complete.Show()
         Assert.Contains(name & ":Scanner:reader;scan:LOGGED", complete.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
         Dim specific As New FormLog(New ServiceInformation(name))
         specific.Show()
-        Assert.Equal({"Scanner:reader;scan:LOGGED"}, specific.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+        Assert.Equal({"Scanner:reader;scan:LOGGED", "Stopped " & name}, specific.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
         Assert.Equal("Filter: " & name, specific.Label1.Text)
         complete.Close()
         specific.Close()

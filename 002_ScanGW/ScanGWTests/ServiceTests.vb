@@ -110,11 +110,13 @@ Public Class ServiceTests
 
     <Fact>
     Public Sub ConsoleTestRunsOnStartAndEndsOnAnEmptyLine()
-        ' A terminal for the program: "script" gives it one, so its input is not redirected.
-        Dim process = Run("script", "-qec ""mono '" & Program & "' interactive"" /dev/null", vbLf)
+        ' A terminal for the program: "script" gives it one, so its input is not redirected. Without
+        ' a licence no scanner is connected, so "t" and "p" find none to address.
+        Dim process = Run("script", "-qec ""mono '" & Program & "' interactive"" /dev/null", "t" & vbLf & "p" & vbLf & vbLf)
         Dim output = process.StandardOutput.ReadToEnd()
         Assert.Contains("Service Version", output)
         Assert.Contains("Service not licenced. Service stopped", output)
         Assert.Contains("Service stopped...", output)
+        Assert.DoesNotContain("Unhandled Exception", output)
     End Sub
 End Class
