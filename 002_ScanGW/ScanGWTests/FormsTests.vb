@@ -377,5 +377,38 @@ Public Class FormsTests
         Assert.Equal("Customer: " & MRegistry.KundeName, about.LabelCompany.Text)
         Assert.StartsWith("License:  valid until", about.LabelLicense.Text)
         about.Close()
+
+        ' Started without an argument, the configuration program writes the licence into the base
+        ' key itself, also once its service list has reloaded.
+        Dim serviceKey = MRegistry.regKey
+        Dim base = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\TELMEDOR\ScanGWK\")
+        Dim values = {"licencekey", "CIDK", "costumer"}
+        Dim kept = values.Select(Function(v) base.GetValue(v)).ToArray()
+        MRegistry.regKey = base
+        Try
+            Dim form As New FormConfiguration()
+            form.Show()
+            form.ButtonRefresh.PerformClick()
+            WhenShown(Of FormAddService)(
+                Sub(f)
+                    WhenShown(Of FormLicence)(Sub(l)
+                                                  l.TextBoxLicenseKey.Text = "SHORT"
+                                                  WhenMessage("OK", texts)
+                                                  l.ButtonActivate.PerformClick()
+                                              End Sub)
+                    f.Button3.PerformClick()
+                    f.ButtonCancel.PerformClick()
+                End Sub)
+            Select_(form, name).Button3.PerformClick()
+            Assert.Equal({"NOK: LK too short: SHORT"}, texts)
+            Assert.Equal("SHORT", base.GetValue("licencekey"))
+            Assert.False(Lizenz.Licensed)
+            form.Close()
+        Finally
+            For i = 0 To values.Length - 1
+                If kept(i) Is Nothing Then base.DeleteValue(values(i), False) Else base.SetValue(values(i), kept(i))
+            Next
+            MRegistry.regKey = serviceKey
+        End Try
     End Sub
 End Class

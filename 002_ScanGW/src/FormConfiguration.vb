@@ -49,7 +49,7 @@ Public Class FormConfiguration
         Dim serviceIndex As Integer = 0
 
         Dim currentvalue = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\TELMEDOR\ScanGWK\")
-        currentvalue.Close()
+
 
         For i As Integer = 0 To allServices.Length - 1
 
@@ -161,7 +161,6 @@ Public Class FormConfiguration
                             If proc.ExitCode = 0 Then
                                 Dim currentvalue = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\TELMEDOR\ScanGWK\")
                                 currentvalue.DeleteSubKeyTree(servicetodelete.ServiceName)
-                                currentvalue.Close()
                             End If
                         Catch ex As Exception
                             ' A declined elevation, or an error while removing the service's

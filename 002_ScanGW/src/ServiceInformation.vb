@@ -384,7 +384,7 @@ Public Class ServiceInformation
             Next
             loSubKeyScanner.Close()
         End If
-        loSubKeyBase.Close()
+        ' The base key stays open: it is also MRegistry.regKey of the configuration program.
         loSubKey.Close()
 
     End Sub
