@@ -11,7 +11,7 @@ export MONO_IOMAP=all
 export SAP_WS_JOURNAL="${SAP_WS_JOURNAL:-$SCANGW_HOME/sap-ws-journal.txt}" SAP_RFC_JOURNAL="${SAP_RFC_JOURNAL:-$SCANGW_HOME/sap-rfc-journal.txt}"
 export PATH="$here/stubs/bin:$PATH"
 mkdir -p "$SCANGW_HOME" "$SCANGW_SERVICES"
-[ -f "$here/002_ScanGW/src/bin/Debug/net48/ScanGW.exe" ] || dotnet build "$here/ScanGW.slnx" -v q >&2 || exit 1
+[ -f "$here/ScanGW/bin/Debug/net48/ScanGW.exe" ] || dotnet build "$here/ScanGW.slnx" -v q >&2 || exit 1
 listening() { (echo > "/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
 if ! listening "${KEYENCE_READER_PORT:-9003}"; then
   nohup dotnet "$here/stubs/KeyenceReader/bin/Debug/net10.0/KeyenceReader.dll" </dev/null >>"$SCANGW_HOME/reader.log" 2>&1 &
@@ -20,4 +20,4 @@ if ! listening 8002; then
   nohup dotnet "$here/stubs/SapWebService/bin/Debug/net10.0/SapWebService.dll" </dev/null >>"$SCANGW_HOME/sap-ws.log" 2>&1 &
 fi
 for i in $(seq 50); do listening "${KEYENCE_READER_PORT:-9003}" && listening 8002 && break; sleep 0.2; done
-exec mono "$here/002_ScanGW/src/bin/Debug/net48/ScanGW.exe" "$@"
+exec mono "$here/ScanGW/bin/Debug/net48/ScanGW.exe" "$@"

@@ -9,7 +9,7 @@ export PATH="$PWD/stubs/bin:$PATH"
 dotnet test LibraryTests/LibraryTests.csproj --no-build --logger "trx;LogFileName=$results/library.trx"
 packages="$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: *//')"
 xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
-  002_ScanGW/ScanGWTests/bin/Debug/net48/ScanGWTests.exe -parallel none -noshadow -xml "$results/scangw.xml"
+  ScanGWTests/bin/Debug/net48/ScanGWTests.exe -parallel none -noshadow -xml "$results/scangw.xml"
 python3 - "$results" <<'PY'
 import glob, sys, xml.etree.ElementTree as ET
 passed = failed = 0
