@@ -64,7 +64,7 @@ Public Class FormAddScanner
         Timer1.Enabled = True
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles ButtonAdd.Click
+    Private Sub ButtonAdd_Click(sender As Object, e As EventArgs) Handles ButtonAdd.Click
 
         If CheckBox1.Checked Then
             Dim scannerName As String = String.Empty
@@ -111,7 +111,7 @@ Public Class FormAddScanner
 
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles ButtonCancel.Click
+    Private Sub ButtonCancel_Click(sender As Object, e As EventArgs) Handles ButtonCancel.Click
         isCanceled = True
         Close()
     End Sub
@@ -140,7 +140,7 @@ Public Class FormAddScanner
         End If
     End Sub
 
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Dim sIpAddress As String = TextBoxIpAddress.Text
         Dim sPort As String = TextBoxPort.Text
         Dim sName As String = String.Empty

@@ -338,9 +338,9 @@ Public Class FormAddService
     End Sub
 
     ''' <summary>
-    ''' Handles ButtonBatchInput. Button3 is handled by Button3_Click_1.
+    ''' Opens the batch input configuration of the selected scanner.
     ''' </summary>
-    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles ButtonBatchInput.Click
+    Private Sub ButtonBatchInput_Click(sender As Object, e As EventArgs) Handles ButtonBatchInput.Click
         If Me.ListBoxScanner.SelectedIndex > -1 Then
 
             ' ListBox.Text is the text of the selected item, i.e. the scanner id.
@@ -484,7 +484,7 @@ Public Class FormAddService
         Me.Close()
     End Sub
 
-    Private Sub Button3_Click_1(sender As Object, e As EventArgs) Handles Button3.Click
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
 
         Dim pDialog As New FormLicence
         response = pDialog.ShowDialog(kunde, Me.preName)

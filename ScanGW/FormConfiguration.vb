@@ -179,7 +179,7 @@ Public Class FormConfiguration
         End If
     End Sub
 
-    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles ButtonRefresh.Click
+    Private Sub ButtonRefresh_Click(sender As Object, e As EventArgs) Handles ButtonRefresh.Click
         LoadServices()
     End Sub
 
@@ -226,7 +226,7 @@ Public Class FormConfiguration
         LoadServices()
     End Sub
 
-    Private Sub Button3_Click_1(sender As Object, e As EventArgs) Handles Button3.Click
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         Dim selectedService = GetCurrentSelectedServiceInformation()
         If Not IsNothing(selectedService) Then
             Dim x As New ServiceProcess.ServiceController(selectedService.ServiceName)
@@ -253,7 +253,7 @@ Public Class FormConfiguration
         End If
     End Sub
 
-    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles ButtonLog.Click
+    Private Sub ButtonLog_Click(sender As Object, e As EventArgs) Handles ButtonLog.Click
         Dim showLog = New FormLog(Nothing)
         showLog.ShowDialog()
 
@@ -290,7 +290,7 @@ Public Class FormConfiguration
         sapAccessForm.ShowDialog()
     End Sub
 
-    Private Sub Button4_Click_1(sender As Object, e As EventArgs) Handles Button4.Click
+    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
         Dim form As FormBatchInputList = New FormBatchInputList
         form.ShowDialog()
     End Sub

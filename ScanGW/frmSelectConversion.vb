@@ -7,7 +7,7 @@ Public Class frmSelectConversion
     Public contype As String = "-"
     Public regextxt As String
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCopy.Click
+    Private Sub btnCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCopy.Click
         contype = "%VALUE%"
         regextxt = ""
         Me.Close()
