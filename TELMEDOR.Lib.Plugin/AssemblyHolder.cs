@@ -58,9 +58,7 @@ namespace TELMEDOR.Lib.Plugin
                 throw new FileNotFoundException();
             }
 
-            byte[] filebytes = File.ReadAllBytes(path);
-
-            return filebytes;
+            return File.ReadAllBytes(path);
         }
 
         private Dictionary<string, AppDomain> appDomains
@@ -99,9 +97,7 @@ namespace TELMEDOR.Lib.Plugin
             // Index 0 assumes the domain already holds at least one assembly; a freshly created
             // domain for an unknown name is returned here too, since GetDomain creates it on
             // demand.
-            var assembly = appdomain.GetAssemblies()[0];
-
-            return assembly;
+            return appdomain.GetAssemblies()[0];
         }
 
         public override Assembly LoadAssembly(string path)

@@ -145,7 +145,7 @@ namespace TELMEDOR.Lib.Plugin
 
         public Assembly LoadPluginFromPath(string path)
         {
-            var assembly = PluginManager<PluginType, PluginInformationType>.assemblyHolder.LoadAssembly(path);
+            var assembly = assemblyHolder.LoadAssembly(path);
             // A plug-in that passes VerifyAssembly is recorded once with its information.
             if (assembly != null && VerifyAssembly(assembly) && !LoadedPlugins.Any(p => p.Location == assembly.Location))
                 LoadedPlugins.Add(GetPluginInformation(assembly));
@@ -184,14 +184,14 @@ namespace TELMEDOR.Lib.Plugin
         public bool UnloadPlugin(Assembly assembly)
         {
             LoadedPlugins.RemoveAll(p => p.Location == assembly.Location);
-            return PluginManager<PluginType, PluginInformationType>.assemblyHolder.UnloadAssembly(assembly);
+            return assemblyHolder.UnloadAssembly(assembly);
         }
 
         public bool UnloadPlugin(string filename)
         {
             var path = Path.Combine(AppRoot, filename);
             LoadedPlugins.RemoveAll(p => p.Location.ToLower() == path.ToLower());
-            return PluginManager<PluginType, PluginInformationType>.assemblyHolder.UnloadAssembly(path);
+            return assemblyHolder.UnloadAssembly(path);
         }
 
         public virtual PluginInformationType GetPluginInformation(Assembly assembly)
@@ -277,7 +277,7 @@ namespace TELMEDOR.Lib.Plugin
             {
                 var matchingType = types.FirstOrDefault(t => t.Name.Contains(obj.ToString()));
                 // Null when no available plugin has a type of that name; no dialog then matches.
-                var pluginType2 = GetPluginByName(obj.ToString())?.GetType();
+                var namedPluginType = GetPluginByName(obj.ToString())?.GetType();
                 #region registration dialog
                 if (matchingType != null)
                 {
@@ -288,7 +288,7 @@ namespace TELMEDOR.Lib.Plugin
                     {
                         var parameterInfos = method.GetParameters();
                         if (method.Name == "ShowDialog" && parameterInfos.Length == 1 &&
-                            parameterInfos[0].ParameterType.FullName == pluginType2?.FullName)
+                            parameterInfos[0].ParameterType.FullName == namedPluginType?.FullName)
                         {
                             // Passes a single null argument, so the dialog starts without an
                             // existing plugin object.
@@ -339,13 +339,9 @@ namespace TELMEDOR.Lib.Plugin
                 var type = plugin.Types.FirstOrDefault(t => t.Name.ToLower() == name.ToLower());
                 if (type != null)
                 {
-                    var assemblyObj = type.Assembly;
-                    var assemblyLoc = type.Assembly.Location;
-                    var assemblyVer = type.Assembly.GetName().Version;
                     // Needs a public parameterless constructor; a type not deriving from
                     // PluginType yields null.
-                    var obj = Activator.CreateInstance(type) as PluginType;
-                    return obj;
+                    return Activator.CreateInstance(type) as PluginType;
                 }
             }
 

@@ -1,5 +1,4 @@
 using Keyence.AutoID.SDK;
-using TELMEDOR.Lib.Scanner;
 using Newtonsoft.Json;
 using System;
 using System.Collections.Concurrent;
@@ -15,7 +14,7 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
     /// Keyence reader driver; all ReaderAccessor use on the receive path, connect and connectivity
     /// checks is serialized through ReaderAccessorLock.
     /// </summary>
-    public sealed class KeyenceScanner : TELMEDOR.Lib.Scanner.Scanner {
+    public sealed class KeyenceScanner : Scanner {
         #region Members and Properties
         [JsonIgnore]
         ReaderAccessor ReaderAccessor { get; set; } = new();
@@ -342,12 +341,12 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
             }
         }
 
-        public override List<TELMEDOR.Lib.Scanner.Scanner> DiscoverScanners() {
+        public override List<Scanner> DiscoverScanners() {
             return DiscoverScannersStatic();
         }
 
-        public static List<TELMEDOR.Lib.Scanner.Scanner> DiscoverScannersStatic() {
-            List<TELMEDOR.Lib.Scanner.Scanner> resultList = new();
+        public static List<Scanner> DiscoverScannersStatic() {
+            List<Scanner> resultList = new();
 
             // A 30 s search timeout per network interface, so discovery can block for minutes on
             // hosts with several interfaces.
@@ -385,11 +384,11 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
         }
 
 
-        public override Task<List<TELMEDOR.Lib.Scanner.Scanner>> DiscoverScannersAsync() {
+        public override Task<List<Scanner>> DiscoverScannersAsync() {
             return DiscoverScannersAsyncStatic();
         }
 
-        public Task<List<TELMEDOR.Lib.Scanner.Scanner>> DiscoverScannersAsyncStatic() {
+        public Task<List<Scanner>> DiscoverScannersAsyncStatic() {
             return Task.Run(() => {
                 return DiscoverScannersStatic();
             });
@@ -479,7 +478,7 @@ namespace TELMEDOR.Lib.Scanner.KeyenceScanner {
         /// queued scans are dropped on the next pass because they may predate the link loss.
         /// </summary>
         private void HandleReconnect(ErrorCode error) {
-            if (DateTime.Now.Subtract(latestReconnectTry).TotalSeconds < 5) {
+            if (DateTime.Now.Subtract(latestReconnectTry) < timeBetweenReconnects) {
                 return;
             }
 

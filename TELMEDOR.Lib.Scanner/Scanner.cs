@@ -116,10 +116,8 @@ namespace TELMEDOR.Lib.Scanner
 
         public override string ToString()
         {
-            var name = Name;
-            var version = Version;
             var available = Available ? "Available" : "Not Available";
-            return $"{name} [{version}] [{available}]";
+            return $"{Name} [{Version}] [{available}]";
         }
     }
 
@@ -177,15 +175,13 @@ namespace TELMEDOR.Lib.Scanner
             if (!Available)
                 System.Diagnostics.Debug.WriteLine(ErrorMessage);
 
-            var info = new ScannerInformation(
+            return new ScannerInformation(
                 assembly.GetName().Version,
                 Types,
                 main,
                 assembly.Location,
                 Available,
                 ErrorMessage);
-
-            return info;
         }
 
         protected override bool VerifyAssembly(Assembly assembly)
