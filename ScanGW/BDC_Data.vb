@@ -118,12 +118,12 @@ Public Class BDCInstruction
     ''' Arguments are positional strings in the order PROGRAM, DYNPRO, DYNBEGIN, FNAM, FVAL.
     ''' Swapping two of them still compiles but stores the values in the wrong fields.
     ''' </summary>
-    Public Sub New(p As String, d As String, b As String, n As String, v As String)
-        _PROGRAM = p
-        _DYNPRO = d
-        _DYNBEGIN = b
-        _FNAM = n
-        _FVAL = v
+    Public Sub New(program As String, dynpro As String, dynbegin As String, fnam As String, fval As String)
+        _PROGRAM = program
+        _DYNPRO = dynpro
+        _DYNBEGIN = dynbegin
+        _FNAM = fnam
+        _FVAL = fval
     End Sub
 
     Public Property PROGRAM As String

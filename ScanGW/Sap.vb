@@ -31,7 +31,7 @@ Public Class Sap
     ''' </summary>
     Public Function Connect(pPath As String) As Boolean
 
-        Dim lSapConfig As ScanGW.Sap.SapConfig = ScanGW.Sap.SapConfig.LoadFromFile(pPath)
+        Dim lSapConfig As SapConfig = SapConfig.LoadFromFile(pPath)
 
         _sapconnection.user = lSapConfig.Suser
         _sapconnection.password = lSapConfig.SapPassword
@@ -51,7 +51,7 @@ Public Class Sap
         End If
     End Function
 
-    Public Function Connect(pSapConfig As ScanGW.Sap.SapConfig) As Boolean
+    Public Function Connect(pSapConfig As SapConfig) As Boolean
 
         _sapconnection.user = pSapConfig.Suser
         _sapconnection.password = pSapConfig.SapPassword
@@ -74,10 +74,10 @@ Public Class Sap
     ''' returned, so the caller gets a SapConfig with every field Nothing; IsEmpty reports that as
     ''' True. _connected is not changed here.
     ''' </summary>
-    Public Function Connect() As ScanGW.Sap.SapConfig
+    Public Function Connect() As SapConfig
 
         If _sapconnection.logon(0, False) <> False Then
-            Return New ScanGW.Sap.SapConfig With {
+            Return New SapConfig With {
                 .Suser = _sapconnection.User,
                 .SapPassword = _sapconnection.Password,
                 .Client = _sapconnection.Client,
@@ -140,7 +140,7 @@ Public Class Sap
     ''' </summary>
     Public Function SaveData() As Boolean
 
-        Dim lSapConfig As New ScanGW.Sap.SapConfig
+        Dim lSapConfig As New SapConfig
 
         lSapConfig.Client = _sapconnection.Client
         lSapConfig.ApplicationServer = _sapconnection.ApplicationServer
@@ -215,7 +215,7 @@ Public Class Sap
                     File.Delete(pPath)
                 End If
 
-                Dim writer As XmlSerializer = New XmlSerializer(GetType(ScanGW.Sap.SapConfig))
+                Dim writer As XmlSerializer = New XmlSerializer(GetType(SapConfig))
                 Using myFileStream As FileStream = New FileStream(pPath, FileMode.Create)
                     writer.Serialize(myFileStream, Me)
                     myFileStream.Close()
@@ -226,11 +226,11 @@ Public Class Sap
             End Try
         End Function
 
-        Public Shared Function LoadFromFile(pPath As String) As ScanGW.Sap.SapConfig
-            Dim writer As XmlSerializer = New XmlSerializer(GetType(ScanGW.Sap.SapConfig))
-            Dim result As ScanGW.Sap.SapConfig
+        Public Shared Function LoadFromFile(pPath As String) As SapConfig
+            Dim writer As XmlSerializer = New XmlSerializer(GetType(SapConfig))
+            Dim result As SapConfig
             Using myFileStream As FileStream = New FileStream(pPath, FileMode.Open)
-                result = CType(writer.Deserialize(myFileStream), ScanGW.Sap.SapConfig)
+                result = CType(writer.Deserialize(myFileStream), SapConfig)
                 myFileStream.Close()
             End Using
             ' Set after deserializing, so it always holds the actual source path, not the stored
@@ -242,7 +242,7 @@ Public Class Sap
         ''' <summary>
         ''' True only when every field except Location is Nothing; an empty string counts as set.
         ''' </summary>
-        Public Shared Function IsEmpty(pSapConfig As ScanGW.Sap.SapConfig) As Boolean
+        Public Shared Function IsEmpty(pSapConfig As SapConfig) As Boolean
             Dim lClient As Boolean = IsNothing(pSapConfig.Client)
             Dim lApplicationServer As Boolean = IsNothing(pSapConfig.ApplicationServer)
             Dim lDestination As Boolean = IsNothing(pSapConfig.Destination)

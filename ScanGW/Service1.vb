@@ -154,7 +154,7 @@ Public Class Service1
     Private Sub OnErrorReceived(sender As Object, e As ErrorReceivedEventArgs)
         ' An error from any single scanner ends the whole service, including the scanners that are
         ' still working.
-        ExitWithFailure(e.[Error])
+        ExitWithFailure(e.Error)
     End Sub
 
     Private Sub OnInformationReceivedEvent(sender As Object, e As InformationReceivedEventArgs)
