@@ -93,14 +93,14 @@ Public Class FormBatchInput
         aline = Regex.Split(xline, ControlChars.Tab)
         Dim prog As String = aline(0).Trim
         Dim dynpro As String = aline(1).Trim
-        Dim fnam As String = aline(2).Trim
-        Dim fval As String = aline(3).Trim
-        Dim unkn As String = aline(4).Trim
-        bdcd.Add(prog, dynpro, fnam, fval, unkn)
-        ' A step whose field name is "T" carries the transaction code, so the last such line sets
-        ' TCode.
-        If fnam = "T" Then
-            bdcd.TCode = fval
+        Dim dynbegin As String = aline(2).Trim
+        Dim fnam As String = aline(3).Trim
+        Dim fval As String = aline(4).Trim
+        bdcd.Add(prog, dynpro, dynbegin, fnam, fval)
+        ' A step whose DYNBEGIN is "T" carries the transaction code in its field name, so the last
+        ' such line sets TCode.
+        If dynbegin = "T" Then
+            bdcd.TCode = fnam
         End If
 
     End Sub
@@ -130,7 +130,7 @@ Public Class FormBatchInput
         End If
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormBatchInput_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The folder must exist before RefreshConfigs, because Directory.GetFiles throws on a
         ' missing directory.
         Dim pfad = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TELMEDOR", "ScanGWK")
