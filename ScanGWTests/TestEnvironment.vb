@@ -99,7 +99,16 @@ Public Module TestEnvironment
     End Sub
 
     Public Function LogMessages() As List(Of String)
-        Return New EventLog("KeyenceScanner").Entries.Cast(Of EventLogEntry)().Select(Function(entry) entry.Message).ToList()
+        Dim attempt = 0
+        Do
+            Try
+                Return New EventLog("KeyenceScanner").Entries.Cast(Of EventLogEntry)().Select(Function(entry) entry.Message).ToList()
+            Catch ex As Exception When attempt < 20
+                ' Mono's file event log fails on an entry that another process is still writing.
+                attempt += 1
+                Thread.Sleep(50)
+            End Try
+        Loop
     End Function
 
     Public Function Journal(name As String) As String
