@@ -12,12 +12,14 @@ Public Module Dialogs
         _waiting.Clear()
     End Sub
 
+    ''' <summary>A form is visible while its Load handler still runs; it counts as shown once Mono raised Shown.</summary>
     Public Sub WhenShown(Of T As Form)(answer As Action(Of T), Optional match As Func(Of T, Boolean) = Nothing)
+        Dim shownRaised = GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance)
         Dim timer As New Timer With {.Interval = 200}
         _waiting.Add(timer)
         AddHandler timer.Tick,
             Sub()
-                Dim form = Application.OpenForms.OfType(Of T)().LastOrDefault(Function(f) f.Visible AndAlso (match Is Nothing OrElse match(f)))
+                Dim form = Application.OpenForms.OfType(Of T)().LastOrDefault(Function(f) f.Visible AndAlso CBool(shownRaised.GetValue(f)) AndAlso (match Is Nothing OrElse match(f)))
                 If form IsNot Nothing Then
                     timer.Stop()
                     answer(form)
