@@ -380,12 +380,10 @@ Public Class ServiceInformation
                     loScanner.Access = EServiceAccess.BatchInput
                 End If
                 Me._scannerids.Add(loScanner)
-                loSubKeyDetailsScanner.Close()
             Next
-            loSubKeyScanner.Close()
         End If
-        ' The base key stays open: it is also MRegistry.regKey of the configuration program.
-        loSubKey.Close()
+        ' The keys stay open: under Mono all open keys of one name are one, so a close here would cut off
+        ' another reader's scan mid-read, or the configuration program's MRegistry.regKey (the base key).
 
     End Sub
 
