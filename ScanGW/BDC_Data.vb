@@ -37,7 +37,7 @@ Public Class BDC_CollectionSerialized
         Dim serializer As XmlSerializer = New XmlSerializer(GetType(BDC_data))
 
         'A FileStream is needed to read the XML document.
-        Using DT As Stream = New FileStream(filename, FileMode.Open)
+        Using DT As Stream = New FileStream(filename, FileMode.Open, FileAccess.Read)
             ' A missing file throws from the FileStream, and malformed XML throws from
             ' Deserialize.
             LoadXML = CType(serializer.Deserialize(DT), BDC_data)

@@ -229,7 +229,7 @@ Public Class Sap
         Public Shared Function LoadFromFile(pPath As String) As SapConfig
             Dim writer As XmlSerializer = New XmlSerializer(GetType(SapConfig))
             Dim result As SapConfig
-            Using myFileStream As FileStream = New FileStream(pPath, FileMode.Open)
+            Using myFileStream As FileStream = New FileStream(pPath, FileMode.Open, FileAccess.Read)
                 result = CType(writer.Deserialize(myFileStream), SapConfig)
                 myFileStream.Close()
             End Using

@@ -222,26 +222,30 @@ Public Class Service1
                             sBDC = BDC_CollectionSerialized.LoadXML(ScannerDefinition.BatchInputConfigPath)
                             ' get RFC data
                             Dim sRFC As New ClassRFC
-                            ' Any open connection is dropped first because each scanner can name
-                            ' its own SAP access config, so the connection must match the scanner
-                            ' of this scan.
-                            If server.IsConnected Then
-                                server.Disconnect()
-                            End If
-                            Dim sFunctionName As String = MRegistry.GetGlobalParameter(MRegistry.GlobalParameter.CALL_TRANSACTION_FROM_TABLE)
-                            server.Connect(Sap.SapConfig.LoadFromFile(ScannerDefinition.SapAccessConfigPath))
-                            If server.IsConnected Then
-                                If sRFC.Add(sFunctionName) Then
-                                    Dim sRet As String = sRFC.SetParamsCALL_TRANSACTION_FROM_TABLE(sBDC, ScanResult, "N", "A")
-                                    Log("Transmission successful.")
-                                    Log("Return value: " & sRet)
+                            ' One scan at a time on the shared connection: the scan of another reader
+                            ' would drop it mid-call.
+                            SyncLock server
+                                ' Any open connection is dropped first because each scanner can name
+                                ' its own SAP access config, so the connection must match the scanner
+                                ' of this scan.
+                                If server.IsConnected Then
+                                    server.Disconnect()
                                 End If
-                                ' The function is removed after every call, whether or not Add
-                                ' succeeded, so the next scan starts from an empty function list.
-                                sRFC.remove(sFunctionName)
-                            Else
-                                Log("Failed: Not connected to Server")
-                            End If
+                                Dim sFunctionName As String = MRegistry.GetGlobalParameter(MRegistry.GlobalParameter.CALL_TRANSACTION_FROM_TABLE)
+                                server.Connect(Sap.SapConfig.LoadFromFile(ScannerDefinition.SapAccessConfigPath))
+                                If server.IsConnected Then
+                                    If sRFC.Add(sFunctionName) Then
+                                        Dim sRet As String = sRFC.SetParamsCALL_TRANSACTION_FROM_TABLE(sBDC, ScanResult, "N", "A")
+                                        Log("Transmission successful.")
+                                        Log("Return value: " & sRet)
+                                    End If
+                                    ' The function is removed after every call, whether or not Add
+                                    ' succeeded, so the next scan starts from an empty function list.
+                                    sRFC.remove(sFunctionName)
+                                Else
+                                    Log("Failed: Not connected to Server")
+                                End If
+                            End SyncLock
                         End If
                     Catch ex As Exception
                         Log("Transmission failed. Error: " & ex.Message & vbCrLf & ex.StackTrace)

@@ -41,6 +41,24 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
+    Public Sub ScansOfTwoReadersReadTheServiceSettingsAtOnce()
+        ' The scan of one reader is still reading the service's keys and files when that of the other reads them.
+        Dim name = ServiceName & "TWO"
+        Install(name, NewScanner("reader", EServiceAccess.BatchInput))
+        Dim reading = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\TELMEDOR\ScanGWK\" & name & "\").CreateSubKey("scanner")
+        Assert.Equal("reader", New ServiceInformation(name).ScannerIds.Single().ScannerId)
+        Assert.Equal("127.0.0.1", reading.CreateSubKey("reader").GetValue("ipaddress"))
+
+        Dim bdcFile = Path.Combine(Work, "two.bdc"), sapFile = Path.Combine(Work, "two.sapc")
+        BDC_CollectionSerialized.SaveXML(New BDC_data With {.TCode = "MIGO"}, bdcFile)
+        Call New ScanGW.Sap.SapConfig With {.Suser = "SCANUSER"}.SaveToFile(sapFile)
+        Using recording = File.OpenRead(bdcFile), access = File.OpenRead(sapFile)
+            Assert.Equal("MIGO", BDC_CollectionSerialized.LoadXML(bdcFile).TCode)
+            Assert.Equal("SCANUSER", ScanGW.Sap.SapConfig.LoadFromFile(sapFile).Suser)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BatchInputTransferOfAScan()
         Dim bdc As New BDC_data With {.TCode = "MIGO"}
         bdc.Add("SAPLMIGO", "0001", "X", "", "")
